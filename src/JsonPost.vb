@@ -1,0 +1,33 @@
+Imports Newtonsoft.Json
+Imports System.Text
+
+Public Class JsonPost
+
+    Dim urlToPost As String = ""
+    Public Sub New(ByVal urlToPost As String)
+        Me.urlToPost = urlToPost
+    End Sub
+
+    ''' <summary>
+    ''' Any exception, including an HTTP error reply, is printed to the console and gives False.
+    ''' </summary>
+    Public Function postData(ByVal dictData As Dictionary(Of String, Object)) As Boolean
+        Dim webClient As New System.Net.WebClient
+        Try
+            webClient.Headers("content-type") = "application/json"
+
+            Dim byRequest As Byte()
+            ' Encoding.Default is the system ANSI code page, so characters outside it are lost
+            ' before the request is sent.
+            Dim dataToPost As Byte() = Encoding.Default.GetBytes(JsonConvert.SerializeObject(dictData, Formatting.Indented))
+            byRequest = webClient.UploadData(urlToPost, "post", dataToPost)
+            System.Console.WriteLine(Encoding.Default.GetString(byRequest))
+            webClient.Dispose()
+            Return True
+        Catch ex As Exception
+            System.Console.WriteLine(ex.Message)
+            Return False
+        End Try
+    End Function
+
+End Class
