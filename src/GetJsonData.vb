@@ -20,7 +20,7 @@ Public Class GetJsonData
         Me.Height = 535
         txtServerScript.Text = My.Computer.FileSystem.ReadAllText("serverscriptfullpath.txt")
         list_Reader = Space(1000)
-        returnCode = SCAPI.ListReader(list_Reader, status)
+        returnCode = SCAPI_COM.ListReader(list_Reader, status)
         Dim le As Integer
         If returnCode = 0 Then
             list_Reader = list_Reader.Trim
@@ -57,7 +57,7 @@ Public Class GetJsonData
         TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "********** Button1_Click-1. Try card reader **********"
         Try
             TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "Try card reader pass.."
-            returnCode = SCAPI.OpenReader(ComboBox1.Text, status)
+            returnCode = SCAPI_COM.OpenReader(ComboBox1.Text, status)
             TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "********** Button1_Click-2. SCAPI.OpenReader **********"
             If returnCode = 0 Then ' successful case
                 TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "SCAPI.OpenReader returnCode=[" & returnCode.ToString & "] [status=" & status.ToString & "]"
@@ -67,7 +67,7 @@ Public Class GetJsonData
                 Dim offset As Integer = 0
                 Dim buffer_size As Integer = 100
                 Dim pLen As Integer = -999
-                returnCode = SCAPI.GetCardStatus(art, offset, buffer_size, pLen, status) 'Get ART of the card form the last Answer To Reset
+                returnCode = SCAPI_COM.GetCardStatus(art, offset, buffer_size, pLen, status) 'Get ART of the card form the last Answer To Reset
                 TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "********** Button1_Click-3. SCAPI.GetCardStatus **********"
                 TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "Get Card Status returnCode=[" & returnCode.ToString & "] [status=" & status.ToString & "] [ART=" & art.Trim & "]"
                 returnCode = 99
@@ -76,7 +76,7 @@ Public Class GetJsonData
                 Dim aidLen As Integer
                 Dim u As Utilities = New Utilities
                 u.Str2Bin("A000000054480001", aid, aidLen)
-                returnCode = SCAPI.SelectApplet(aid(0), aidLen, status)
+                returnCode = SCAPI_COM.SelectApplet(aid(0), aidLen, status)
                 TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "********** Button1_Click-4. SCAPI.electApplet **********"
                 If returnCode = 0 Then
                     TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "SelectApplet returnCode=[" & returnCode.ToString & "] "
@@ -87,12 +87,12 @@ Public Class GetJsonData
                     Dim pData As String
                     Dim data_size As Integer = 13
                     pData = Space(15)
-                    returnCode = SCAPI.ReadData(data_offset, buffer_length, data_size, pData, status)
+                    returnCode = SCAPI_OPE.ReadData(data_offset, buffer_length, data_size, pData, status)
                     TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "********** Button1_Click-5. ReadData **********"
                     TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "ReadData returnCode=[" & returnCode.ToString & "] "
                     TextBoxPID.Text = pData
                     u.Str2Bin("A000000084060002", aid, aidLen)
-                    returnCode = SCAPI.SelectApplet(aid(0), aidLen, status)
+                    returnCode = SCAPI_COM.SelectApplet(aid(0), aidLen, status)
                     TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "********** Button1_Click-6. SelectApplet **********"
                     TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "SelectApplet.. returnCode=[" & returnCode.ToString & "] "
                     Dim pCid As String = Space(16)
@@ -100,7 +100,7 @@ Public Class GetJsonData
                     Dim pLoffice As String = Space(20)
                     Dim pPerso As String = Space(20)
                     Dim pPreperso As String = Space(20)
-                    returnCode = SCAPI.GetCardInfo(pCid, pLoffice, pHn, pPreperso, pPerso, status)
+                    returnCode = SCAPI_COM.GetCardInfo(pCid, pLoffice, pHn, pPreperso, pPerso, status)
                     TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "********** Button1_Click-7. GetCardInfo **********"
                     TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "GetCardInfo.. returnCode=[" & returnCode.ToString & "] "
                     TextBoxCID.Text = pCid
@@ -182,7 +182,7 @@ Public Class GetJsonData
         Try
             TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "Try Pass.."
             u.Str2Bin("A000000084060002", aid, aidLen)
-            returnCode = SCAPI.SelectApplet(aid(0), aidLen, status)
+            returnCode = SCAPI_COM.SelectApplet(aid(0), aidLen, status)
             TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "********** Button5Click-2. SCAPI.SelectApplet **********"
             TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "SCAPI.SelectApplet [returnCode=" & returnCode.ToString & "]"
             Dim mode As String
@@ -194,7 +194,7 @@ Public Class GetJsonData
             authorize = 0
             returnCode = 99
             status = -99
-            returnCode = SCAPI.GetInfoADM(mode, mode_buffe, authorize, info, status)
+            returnCode = SCAPI_OPE.GetInfoADM(mode, mode_buffe, authorize, info, status)
             TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "********** Button5Click-3. GetInfoADM **********"
             If authorize = 0 Then
                 TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "SCAPI.GetInfoADM - Cannot PIN Function"
@@ -204,7 +204,7 @@ Public Class GetJsonData
                 Dim ptry_remain As Integer
                 returnCode = 99
                 status = -99
-                returnCode = SCAPI.VerifyPIN(1, 0, ptry_remain, status)
+                returnCode = SCAPI_OPE.VerifyPIN(1, 0, ptry_remain, status)
                 TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "********** Button5Click-4. VerifyPIN **********"
                 If returnCode <> 0 Then
                     If status = 1001 Then
@@ -230,7 +230,7 @@ Public Class GetJsonData
                         Dim matchStatus As Integer = 0
                         returnCode = 99
                         status = -99
-                        returnCode = SCAPI.GetMatchStatus(sizeId_GetMatchStatus, mode_GetMatchStatus, str_GetMatchStatus, sizeOfSubject, cryptoSubject, cryptoSubjectBufferLen, matchStatus, status)
+                        returnCode = SCAPI_OPE.GetMatchStatus(sizeId_GetMatchStatus, mode_GetMatchStatus, str_GetMatchStatus, sizeOfSubject, cryptoSubject, cryptoSubjectBufferLen, matchStatus, status)
                         TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "********** Button5Click-6. GetMatchStatus **********"
                         If returnCode <> 0 Then
                             TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "Get Match Status Error [returnCode=" & returnCode.ToString & "] [Status=" & status.ToString & "]"
@@ -491,7 +491,7 @@ Public Class GetJsonData
             TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "Try pass.."
             returnCode = 99
             status = -99
-            returnCode = SCAPI.OpenReader(ComboBox2.Text, status)
+            returnCode = SCAPI_COM.OpenReader(ComboBox2.Text, status)
             TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "********** Button6_Click-grantAccessLKbyCARD-2. SCAPI.OpenReader **********"
             If returnCode = 0 Then ' successful case
                 TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "SCAPI.OpenReader pass"
@@ -501,7 +501,7 @@ Public Class GetJsonData
                 Dim pLen As Integer = -999
                 returnCode = 99
                 status = -99
-                returnCode = SCAPI.GetCardStatus(art, offset, buffer_size, pLen, status) 'Get ART of the card form the last Answer To Reset
+                returnCode = SCAPI_COM.GetCardStatus(art, offset, buffer_size, pLen, status) 'Get ART of the card form the last Answer To Reset
                 TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "********** Button6_Click-grantAccessLKbyCARD-3. SCAPI.GetCardStatus **********"
                 TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "SCAPI.GetCardStatus 5090 [returnCode=" & returnCode.ToString & "] [status" & status.ToString & "] [ART=" & art.Trim & "]"
                 Dim aid As Byte() = New Byte(64) {}
@@ -510,7 +510,7 @@ Public Class GetJsonData
                 u.Str2Bin("A000000054480001", aid, aidLen)
                 returnCode = 99
                 status = -99
-                returnCode = SCAPI.SelectApplet(aid(0), aidLen, status)
+                returnCode = SCAPI_COM.SelectApplet(aid(0), aidLen, status)
                 TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "********** Button6_Click-grantAccessLKbyCARD-4. SCAPI.SelectApplet **********"
                 If returnCode = 0 Then
                     TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "SCAPI.SelectApplet [status" & status.ToString & "]"
@@ -521,7 +521,7 @@ Public Class GetJsonData
                     pData = Space(13)
                     returnCode = 99
                     status = -99
-                    returnCode = SCAPI.ReadData(data_offset, buffer_length, data_size, pData, status)
+                    returnCode = SCAPI_OPE.ReadData(data_offset, buffer_length, data_size, pData, status)
                     TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "********** Button6_Click-grantAccessLKbyCARD-5. SCAPI.ReadData **********"
                     TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "SCAPI.ReadData [pPID=" & pData & "]"
                     If inputPID.Length = 0 Then
@@ -536,7 +536,7 @@ Public Class GetJsonData
                     Dim pPreperso As String = Space(20)
                     returnCode = 99
                     status = -99
-                    returnCode = SCAPI.GetCardInfo(pCid, pLoffice, pHn, pPreperso, pPerso, status)
+                    returnCode = SCAPI_COM.GetCardInfo(pCid, pLoffice, pHn, pPreperso, pPerso, status)
                     pPreperso = Space(20)
                     pPreperso = Space(20)
                     TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "********** Button6_Click-grantAccessLKbyCARD-6. SCAPI.GetCardInfo **********"
@@ -544,7 +544,7 @@ Public Class GetJsonData
                     u.Str2Bin("A000000084060002", aid, aidLen)
                     returnCode = 99
                     status = -99
-                    returnCode = SCAPI.SelectApplet(aid(0), aidLen, status)
+                    returnCode = SCAPI_COM.SelectApplet(aid(0), aidLen, status)
                     TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "********** Button6_Click-grantAccessLKbyCARD-7. SCAPI.SelectApplet **********"
                     TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "SCAPI.SelectApplet [returnCode=" & returnCode.ToString & "]"
                     Dim mode As String
@@ -556,7 +556,7 @@ Public Class GetJsonData
                     authorize = 0
                     returnCode = 99
                     status = -99
-                    returnCode = SCAPI.GetInfoADM(mode, mode_buffe, authorize, info, status)
+                    returnCode = SCAPI_OPE.GetInfoADM(mode, mode_buffe, authorize, info, status)
                     TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "********** Button6_Click-grantAccessLKbyCARD-8. SCAPI.GetInfoADM **********"
                     TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "SCAPI.GetInfoADM [returnCode=" & returnCode.ToString & "] [authorize=" & authorize.ToString & "]"
                     authorize = 1
@@ -637,7 +637,7 @@ Public Class GetJsonData
         status = 0
         Try
             TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine
-            returnCode = SCAPI.OpenReader(ComboBox2.Text, status)
+            returnCode = SCAPI_COM.OpenReader(ComboBox2.Text, status)
             If returnCode = 0 Then ' successful case
                 returnCode = 0
                 status = 0
@@ -645,11 +645,11 @@ Public Class GetJsonData
                 Dim offset As Integer = 0
                 Dim buffer_size As Integer = 100
                 Dim pLen As Integer = -999
-                returnCode = SCAPI.GetCardStatus(art, offset, buffer_size, pLen, status) 'Get ART of the card form the last Answer To Reset
+                returnCode = SCAPI_COM.GetCardStatus(art, offset, buffer_size, pLen, status) 'Get ART of the card form the last Answer To Reset
                 returnCode = 0
                 status = 0
                 u.Str2Bin("A000000054480001", aid, aidLen)
-                returnCode = SCAPI.SelectApplet(aid(0), aidLen, status)
+                returnCode = SCAPI_COM.SelectApplet(aid(0), aidLen, status)
                 If returnCode = 0 Then
                     returnCode = 0
                     status = 0
@@ -658,7 +658,7 @@ Public Class GetJsonData
                     Dim pData As String
                     Dim data_size As Integer = 13
                     pData = Space(13)
-                    returnCode = SCAPI.ReadData(offset, buffer_length, data_size, pData, status)
+                    returnCode = SCAPI_OPE.ReadData(offset, buffer_length, data_size, pData, status)
                     TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "pPID=" & pData & ", offset=" & buffer_length & ", data_size=" & data_size & ", status=" & status
                     TextBoxPIDex.Text = pData
                     Dim pCid As String = Space(16)
@@ -668,10 +668,10 @@ Public Class GetJsonData
                     Dim pPreperso As String = Space(20)
                     returnCode = 0
                     status = 0
-                    returnCode = SCAPI.GetCardInfo(pCid, pLoffice, pHn, pPreperso, pPerso, status)
+                    returnCode = SCAPI_COM.GetCardInfo(pCid, pLoffice, pHn, pPreperso, pPerso, status)
                     TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "pCID=" & pCid & ", pre_perso=" & pPreperso & ", perso=" & pPerso
                     u.Str2Bin("A000000084060002", aid, aidLen)
-                    returnCode = SCAPI.SelectApplet(aid(0), aidLen, status)
+                    returnCode = SCAPI_COM.SelectApplet(aid(0), aidLen, status)
                     Dim mode As String
                     Dim info As String
                     Dim authorize As Integer
@@ -679,12 +679,12 @@ Public Class GetJsonData
                     mode = Space(5)
                     info = Space(33)
                     authorize = 0
-                    returnCode = SCAPI.GetInfoADM(mode, mode_buffe, authorize, info, status)
+                    returnCode = SCAPI_OPE.GetInfoADM(mode, mode_buffe, authorize, info, status)
                     If authorize = 0 Then
                         TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "5090 Cannot PIN Function"
                     Else
                         Dim ptry_remain As Integer
-                        returnCode = SCAPI.VerifyPIN(1, 0, ptry_remain, status)
+                        returnCode = SCAPI_OPE.VerifyPIN(1, 0, ptry_remain, status)
                         If returnCode <> 0 Then
                             If status = 1001 Then
                                 TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "5090 PIN Incorrect try = " & ptry_remain.ToString
@@ -697,7 +697,7 @@ Public Class GetJsonData
                             Dim cryptoSubject As String = Space(64)
                             Dim cryptoSubjectBufferLen As Integer = 64
                             Dim matchStatus As Integer = 0
-                            returnCode = SCAPI.GetMatchStatus(sizeId_GetMatchStatus, mode_GetMatchStatus, str_GetMatchStatus, sizeOfSubject, cryptoSubject, cryptoSubjectBufferLen, matchStatus, status)
+                            returnCode = SCAPI_OPE.GetMatchStatus(sizeId_GetMatchStatus, mode_GetMatchStatus, str_GetMatchStatus, sizeOfSubject, cryptoSubject, cryptoSubjectBufferLen, matchStatus, status)
                             If returnCode <> 0 Then
                                 TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "5090 Get Match Status Error " & status.ToString
                             Else
@@ -806,8 +806,8 @@ Public Class GetJsonData
     End Sub
     Private Sub showImage(jsonInput As String)
         Dim f As New FormIMG()
-        Dim oImage As New LK_00023_01_038()
-        oImage = JsonConvert.DeserializeObject(Of LK_00023_01_038)(jsonInput)
+        Dim oImage As New ImageAttachment()
+        oImage = JsonConvert.DeserializeObject(Of ImageAttachment)(jsonInput)
         Dim newByte As Byte() = Convert.FromBase64String(oImage.image)
         Dim stream As New IO.MemoryStream(newByte)
         f.PictureBox1.Image = Drawing.Image.FromStream(stream)

@@ -32,7 +32,7 @@ Public Class MOJAMI
     Dim pData027 As String
 
     '********dim DB
-    Dim connction As MySqlConnection = New MySqlConnection("datasource=torroro.example;port=3306;username=torroro_db;password=YOUR_DB_PASSWORD;database=torroro_db;charset=tis620;")
+    Dim connction As MySqlConnection = New MySqlConnection(My.Settings.LinkageConnection)
 
     Private Sub MOJAMI_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         FrmnonConnect()
@@ -43,7 +43,7 @@ Public Class MOJAMI
         lbAddress.Text = "-"
 
         list_Reader = Space(1000)
-        returnCode = SCAPI.ListReader(list_Reader, status)
+        returnCode = SCAPI_COM.ListReader(list_Reader, status)
         If returnCode = 0 Then
             list_Reader = list_Reader.Trim
             Dim n As Integer = Convert.ToInt32(list_Reader.ToString.Substring(0, 2))
@@ -73,7 +73,7 @@ Public Class MOJAMI
         returnCode = 99
         status = -99
         Try
-            returnCode = SCAPI.OpenReader(ComboBox1.Text, status)
+            returnCode = SCAPI_COM.OpenReader(ComboBox1.Text, status)
             If returnCode = 0 Then
                 returnCode = 99
                 status = -99
@@ -81,7 +81,7 @@ Public Class MOJAMI
                 Dim state_size As Integer = 0
                 Dim state_bfsize As Integer = 100
                 Dim state_onl As Integer = -999
-                returnCode = SCAPI.GetCardStatus(state, state_size, state_bfsize, state_onl, status)
+                returnCode = SCAPI_COM.GetCardStatus(state, state_size, state_bfsize, state_onl, status)
 
                 returnCode = 99
                 status = -99
@@ -89,7 +89,7 @@ Public Class MOJAMI
                 Dim nAID As Integer
                 Dim util As Utilities = New Utilities()
                 util.Str2Bin("A000000054480001", bytAID, nAID)
-                returnCode = SCAPI.SelectApplet(bytAID(0), nAID, status)
+                returnCode = SCAPI_COM.SelectApplet(bytAID(0), nAID, status)
                 If returnCode = 0 Then
                     returnCode = 99
                     status = -99
@@ -99,7 +99,7 @@ Public Class MOJAMI
                     Dim read_data As String
                     Dim read_length As Integer = 13
                     read_data = Space(15)
-                    returnCode = SCAPI.ReadData(read_pos, read_offset, read_length, read_data, status)
+                    returnCode = SCAPI_OPE.ReadData(read_pos, read_offset, read_length, read_data, status)
                     U_PID = read_data
                     lbOfficerName.Text = U_PID
 
@@ -107,19 +107,19 @@ Public Class MOJAMI
                     read_offset = 17
                     read_length = 100
                     read_data = Space(100)
-                    returnCode = SCAPI.ReadData(read_pos, read_offset, read_length, read_data, status)
+                    returnCode = SCAPI_OPE.ReadData(read_pos, read_offset, read_length, read_data, status)
                     officerName = read_data
                     lbOfficerName.Text = officerName.Replace("##", " ").Replace("#", "")
 
                     '********READ CID
                     util.Str2Bin("A000000084060002", bytAID, nAID)
-                    returnCode = SCAPI.SelectApplet(bytAID(0), nAID, status)
+                    returnCode = SCAPI_COM.SelectApplet(bytAID(0), nAID, status)
                     Dim i_app_label As String = Space(16)
                     Dim i_person_id As String = Space(20)
                     Dim i_expire_date As String = Space(20)
                     Dim i_start_date As String = Space(20)
                     Dim i_card_id As String = Space(20)
-                    returnCode = SCAPI.GetCardInfo(i_app_label, i_start_date, i_card_id, i_person_id, i_expire_date, status)
+                    returnCode = SCAPI_COM.GetCardInfo(i_app_label, i_start_date, i_card_id, i_person_id, i_expire_date, status)
                     U_CID = i_app_label
                 End If
 
@@ -185,7 +185,7 @@ Public Class MOJAMI
         Dim nAID As Integer
         Try
             util.Str2Bin("A000000084060002", bytAID, nAID)
-            returnCode = SCAPI.SelectApplet(bytAID(0), nAID, status)
+            returnCode = SCAPI_COM.SelectApplet(bytAID(0), nAID, status)
 
             Dim info As String = Space(5)
             Dim info_size As Integer = 0
@@ -193,7 +193,7 @@ Public Class MOJAMI
             Dim pinfunc_size As Integer = 0
             returnCode = 99
             status = -99
-            returnCode = SCAPI.GetInfoADM(info, info_size, pinfunc_size, pinfunc, status)
+            returnCode = SCAPI_OPE.GetInfoADM(info, info_size, pinfunc_size, pinfunc, status)
             If pinfunc_size = 0 Then
                 msgBox.Text = msgBox.Text + Environment.NewLine + "Cannot PIN Function"
                 Exit Try
@@ -203,7 +203,7 @@ Public Class MOJAMI
             status = -99
             Debug.WriteLine("Before Verify Pin Code.")
             Dim pin_left As Integer
-            returnCode = SCAPI.VerifyPIN(rand_num, verify_pin, pin_left, status)
+            returnCode = SCAPI_OPE.VerifyPIN(rand_num, verify_pin, pin_left, status)
             If returnCode <> 0 Then
                 If status = 1001 Then
                     msgBox.Text = msgBox.Text + Environment.NewLine + "PIN Incorrect try = " & pin_left.ToString
@@ -223,7 +223,7 @@ Public Class MOJAMI
 
             returnCode = 99
             status = -99
-            returnCode = SCAPI.GetMatchStatus(rand_number, match_index, xkey_val, xkey_size, Gm_val, Gm_bfsize, Gm_size, status)
+            returnCode = SCAPI_OPE.GetMatchStatus(rand_number, match_index, xkey_val, xkey_size, Gm_val, Gm_bfsize, Gm_size, status)
             If returnCode <> 0 Then
                 msgBox.Text = msgBox.Text + Environment.NewLine + "Get Match Status Error " + status.ToString
                 Exit Try

@@ -1,0 +1,3 @@
+Public Class FormIMG
+
+End Class
