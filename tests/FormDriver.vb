@@ -30,7 +30,7 @@ Friend Module FormDriver
     ''' Runs action; every modal window it opens is read and closed with the answer given for it
     ''' (OK when none is given). Returns what each window showed: its caption, message and texts.
     ''' </summary>
-    Public Function WithDialogs(action As Action, Optional answer As Func(Of String, DialogResult) = Nothing) As List(Of String)
+    Public Function WithDialogs(action As Action, Optional answer As Func(Of Form, DialogResult) = Nothing) As List(Of String)
         Dim seen As New List(Of String)
         Dim handled As New HashSet(Of Form)
         Dim timer As New Timer With {.Interval = 100}
@@ -38,9 +38,8 @@ Friend Module FormDriver
             Sub()
                 For Each f In Application.OpenForms.Cast(Of Form)().ToList()
                     If f.Modal AndAlso f.Visible AndAlso handled.Add(f) Then
-                        Dim text = DialogText(f)
-                        seen.Add(text)
-                        f.DialogResult = If(answer Is Nothing, DialogResult.OK, answer(text))
+                        seen.Add(DialogText(f))
+                        f.DialogResult = If(answer Is Nothing, DialogResult.OK, answer(f))
                     End If
                 Next
             End Sub
@@ -54,7 +53,7 @@ Friend Module FormDriver
         Return seen
     End Function
 
-    Private Function DialogText(f As Form) As String
+    Public Function DialogText(f As Form) As String
         Dim parts As New List(Of String) From {f.Text}
         Dim message = f.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic)
         If message IsNot Nothing Then parts.Add(CStr(message.GetValue(f)))
@@ -67,6 +66,14 @@ Friend Module FormDriver
             Next
         End While
         Return String.Join(vbLf, parts)
+    End Function
+
+    ''' <summary>Answers an input box with the text typed into it.</summary>
+    Public Function Typed(text As String) As Func(Of Form, DialogResult)
+        Return Function(box)
+                   box.Controls.OfType(Of TextBox)().First().Text = text
+                   Return DialogResult.OK
+               End Function
     End Function
 
     ''' <summary>Runs action with an environment setting of the stand-ins changed.</summary>
@@ -123,6 +130,22 @@ Friend Module FormDriver
         Dim f As New MOJAMI()
         f.Show()
         Pump(Function() f.msgBox.Text.Contains("X-KEY"))
+        Return f
+    End Function
+
+    ''' <summary>Creates GetJsonData in the folder it runs in and picks the officer's and the citizen's readers.</summary>
+    Public Function StartGetJsonData() As GetJsonData
+        Environment.CurrentDirectory = AppDomain.CurrentDomain.BaseDirectory
+        Dim f As New GetJsonData()
+        f.Show()
+        f.ComboBox1.SelectedIndex = 0
+        f.ComboBox2.SelectedIndex = 1
+        Return f
+    End Function
+
+    Public Function LoggedInGetJsonData() As GetJsonData
+        Dim f = StartGetJsonData()
+        CallHandler(f, "Button1_Click", f.Button1, EventArgs.Empty)
         Return f
     End Function
 

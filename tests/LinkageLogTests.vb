@@ -102,12 +102,12 @@ Public Class LinkageLogTests
     <Fact>
     Public Sub ClosingAsksFirstAndYesClosesTheConnection()
         Using f = LoggedInMojami()
-            Dim asked = WithDialogs(AddressOf f.Close, Function(text) DialogResult.No)
+            Dim asked = WithDialogs(AddressOf f.Close, Function(box) DialogResult.No)
             Assert.Contains("คุณต้องการปิดโปรแกรมใช่หรือไม่?", asked.Single())
             Assert.True(f.Visible)
             Assert.Equal(ConnectionState.Open, CType(FieldOf(f, "connction"), MySqlConnection).State)
 
-            WithDialogs(AddressOf f.Close, Function(text) DialogResult.Yes)
+            WithDialogs(AddressOf f.Close, Function(box) DialogResult.Yes)
             Assert.False(f.Visible)
             Assert.Equal("Not Connected", f.Label12.Text)
             Assert.Equal(ConnectionState.Closed, CType(FieldOf(f, "connction"), MySqlConnection).State)

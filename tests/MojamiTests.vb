@@ -18,7 +18,7 @@ Public Class MojamiTests
             Function() WithDialogs(Sub()
                                        f = New MOJAMI()
                                        f.Show()
-                                   End Sub, Function(text) DialogResult.Yes))
+                                   End Sub, Function(box) DialogResult.Yes))
         Assert.Contains("UNKNOWN READER", boxes(0))
         Assert.False(f.Visible)
     End Sub

@@ -520,7 +520,7 @@ short AMI_REQUEST(const char *server, const char *req, int req_size, char *out, 
                                       "subdistrictDesc", "districtDesc", "provinceDesc"};
         for (int i = 0; i < 8; i++) {
             json_field(address, parts[i], text, sizeof text);
-            if (*text && strcmp(text, "null") && strlen(house) + strlen(text) + 2 < sizeof house) {
+            if (*text && strcmp(text, "null") && strcmp(text, "0") && strlen(house) + strlen(text) + 2 < sizeof house) {
                 strcat(house, *house ? "#" : "");
                 strcat(house, text);
             }
