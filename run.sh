@@ -7,10 +7,8 @@ cd "$(dirname "$0")"
 dotnet build src/RENROZA.vbproj
 dotnet build stubs/notepad/notepad.vbproj
 ./services.sh start
-trap './services.sh stop' EXIT
+trap "'$PWD/services.sh' stop" EXIT
 export PATH=$PWD/stubs/notepad/bin/Debug:$PATH
 export MONO_IOMAP=all
-export SCAPI_READERS=${SCAPI_READERS:-$PWD/stubs/readers}
-export AMI_REGISTRY=${AMI_REGISTRY:-$PWD/stubs/registry}
 cd src/bin/Debug
 mono RENROZA.exe

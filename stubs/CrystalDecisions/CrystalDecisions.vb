@@ -1,15 +1,13 @@
 ' Stand-in for the Crystal Reports runtime, a renderer that is not rebuilt here: a report keeps
-' the file it was loaded from and the parameter values it was given, and the viewer's Refresh
-' shows each parameter with its value as text.
+' the parameter values it is given (the report file it loads is not read), and the viewer's
+' Refresh shows each parameter with its value as text.
 
 Namespace CrystalDecisions.CrystalReports.Engine
 
     Public Class ReportDocument
-        Public ReadOnly Property FileName As String
         Friend ReadOnly ParameterValues As New Dictionary(Of String, Object)
 
         Public Sub Load(filename As String)
-            _FileName = filename
         End Sub
 
         Public Sub SetParameterValue(name As String, value As Object)
