@@ -169,7 +169,7 @@ Public Class GetJsonDataTests
             Assert.Equal("1100000000004", f.jsonSearchItem(marriage, "femalePID"))
             Assert.Equal("", f.jsonSearchItem("", "femalePID"))
 
-            Dim dict = WithDialogs(Sub() f.json2array("{""a"":""1"",""femalePID"":""2""}"))
+            Assert.Contains("femalePID=2", WithDialogs(Sub() f.json2array("{""a"":""1"",""femalePID"":""2""}")).Single())
             Dim pairs = f.json2array("{""a"":""1"",""b"":""x y""}")
             Assert.Equal("x y", pairs("b"))
 
