@@ -88,13 +88,10 @@ Friend Module FormDriver
     End Function
 
     Public Sub WithSetting(name As String, value As String, action As Action)
-        Dim old = Environment.GetEnvironmentVariable(name)
-        Environment.SetEnvironmentVariable(name, value)
-        Try
-            action()
-        Finally
-            Environment.SetEnvironmentVariable(name, old)
-        End Try
+        WithSetting(name, value, Function()
+                                     action()
+                                     Return True
+                                 End Function)
     End Sub
 
     ''' <summary>A readers folder of its own: each pair is a reader's name and the card file's text.</summary>

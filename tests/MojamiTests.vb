@@ -50,7 +50,6 @@ Public Class MojamiTests
     <Fact>
     Public Sub EnvelopeFromAnOlderXKeyIsRefused()
         Using f = StartMojami()
-            Dim officer = CardText("Reader 1")
             Ami("9080" & "3100000000011" & "AD0000000000A011" & "00887")
             f.Button3.PerformClick()
             Assert.Contains("[rs=00002]", f.msgBox.Text)

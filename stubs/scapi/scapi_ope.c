@@ -355,10 +355,10 @@ short EnvelopeGMSx(int mode, const char *in, int in_size, char *out, int *out_si
 
 /* ---- Linkage Center ---- */
 
-static Session *session_by(const char *field_cid, const char *tkey)
+static Session *session_by(const char *cid, const char *tkey)
 {
     for (int i = 0; i < session_count; i++) {
-        if (field_cid && !strcmp(sessions[i].cid, field_cid)) return &sessions[i];
+        if (cid && !strcmp(sessions[i].cid, cid)) return &sessions[i];
         if (tkey && *sessions[i].tkey && !strcmp(sessions[i].tkey, tkey)) return &sessions[i];
     }
     return NULL;
@@ -434,9 +434,8 @@ short AMI_REQUEST(const char *server, const char *req, int req_size, char *out, 
                   int timeout, int *status)
 {
     (void)server; (void)timeout;
-    char path[1024], key[65];
-    snprintf(path, sizeof path, "%s", setting("AMI_REGISTRY", DEFAULT_REGISTRY));
-    DIR *dir = opendir(path);
+    char key[65];
+    DIR *dir = opendir(setting("AMI_REGISTRY", DEFAULT_REGISTRY));
     if (!dir) return fail(status, AMI_CANT_CONNECT);
     closedir(dir);
     *out_size = 0;
