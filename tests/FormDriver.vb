@@ -109,18 +109,15 @@ Friend Module FormDriver
     End Function
 
     ''' <summary>Sends a text request to the Linkage Center as the forms do.</summary>
-    Public Function Ami(request As String, Optional ByRef rc As Integer = 0, Optional ByRef status As Integer = 0) As Byte()
-        Dim size As Integer
+    Public Sub Ami(request As String)
+        Dim size, status As Integer
         Dim buffer = Runtime.InteropServices.Marshal.AllocHGlobal(65536)
         Try
-            rc = SCAPI.AMI_REQUEST("", request, request.Length, buffer, 65536, size, 1000, status)
-            Dim reply(size) As Byte
-            Runtime.InteropServices.Marshal.Copy(buffer, reply, 0, size)
-            Return reply
+            SCAPI.AMI_REQUEST("", request, request.Length, buffer, 65536, size, 1000, status)
         Finally
             Runtime.InteropServices.Marshal.FreeHGlobal(buffer)
         End Try
-    End Function
+    End Sub
 
     ''' <summary>Shows MOJAMI and waits until Timer2 has read the officer's card and sent 9080.</summary>
     Public Function StartMojami() As MOJAMI

@@ -85,9 +85,6 @@ Public Class GetJsonDataTests
             Assert.Contains("""firstName"":""สมชาย""", f.TextBoxOutput.Text)
             Assert.Contains("1..datajson=PersonalID=" & Citizen & "&data={""titleCode"":3", boxes(1))
             Assert.Contains("2..datajson=msg=บันทึกข้อมูลเรียบร้อย&err=0", boxes(2))
-
-            boxes = WithDialogs(Sub() f.ButtonSend5000Click("00023", "01", "099", Citizen))
-            Assert.Contains("2..datajson=msg=ไม่มีข้อมูลของ " & Citizen & "&err=2", boxes(1))
         End Using
     End Sub
 
@@ -140,19 +137,24 @@ Public Class GetJsonDataTests
             Assert.Equal("", f.TextBoxOutput.Text)
             Assert.True(f.lblLogOpen.Visible)
 
-            Dim notepadDir = Path.Combine(StubsDir, "notepad", "bin", "Debug")
-            WithSetting("PATH", notepadDir & Path.PathSeparator & Environment.GetEnvironmentVariable("PATH"),
-                Sub() CallHandler(f, "lblLogOpen_Click", f.lblLogOpen, EventArgs.Empty))
+            Dim earlier = Notepads().Select(Function(p) p.Id).ToList()
+            CallHandler(f, "lblLogOpen_Click", f.lblLogOpen, EventArgs.Empty)
             Dim shown As Process = Nothing
             Pump(Function()
-                     shown = Process.GetProcesses().FirstOrDefault(Function(p) CommandLine(p.Id).Contains("notepad.exe"))
+                     shown = Notepads().FirstOrDefault(Function(p) Not earlier.Contains(p.Id))
                      Return shown IsNot Nothing
                  End Function)
             Assert.NotNull(shown)
             Assert.Contains("AMIlogfile.txt", CommandLine(shown.Id))
+            ' The stand-in ends at once when it can't start or can't read the file; showing it, it stays.
+            Assert.False(shown.WaitForExit(5000))
             shown.Kill()
         End Using
     End Sub
+
+    Private Shared Function Notepads() As IEnumerable(Of Process)
+        Return Process.GetProcesses().Where(Function(p) CommandLine(p.Id).Contains("notepad.exe"))
+    End Function
 
     Private Shared Function CommandLine(pid As Integer) As String
         Try

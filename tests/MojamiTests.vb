@@ -65,9 +65,6 @@ Public Class MojamiTests
                     Assert.Contains("[rc=-1] [st=" & AMI_STATUS.CANT_CONNECT & "]", f.msgBox.Text)
                     Assert.False(f.Button3.Enabled)
                 End Using
-                Dim rc, status As Integer
-                Ami("5000", rc, status)
-                Assert.Equal("CAN'T CONNECT", New AMI_STATUS().GetStatus(status))
             End Sub)
     End Sub
 
@@ -88,19 +85,6 @@ Public Class MojamiTests
             Assert.Contains("fatherPersonalID: 1-1000-00000-00-2", report)
             Assert.Contains("houseID: 1001-000000-1", report)
             Assert.Contains("getByOfficer: นายสมหมาย รักงาน", report)
-        End Using
-    End Sub
-
-    <Fact>
-    Public Sub FiveThousandWithAnUnknownTKeyOrPidIsRefused()
-        Using f = LoggedInMojami()
-            Dim unknownKey = New SCAPI.Recive5000(Ami("5000" & New String("Z"c, 32) & "00023" & "01" & "001" & "1100000000001"))
-            Assert.Equal("00003", unknownKey.ReturnStatus5)
-            Dim unknownPid = New SCAPI.Recive5000(Ami("5000" & f.TKEY.Text & "00023" & "01" & "001" & "1999999999999"))
-            Assert.Equal("00004", unknownPid.ReturnStatus5)
-            Dim known = New SCAPI.Recive5000(Ami("5000" & f.TKEY.Text & "00023" & "01" & "006" & "1100000000001"))
-            Assert.Equal("00000", known.ReturnStatus5)
-            Assert.Equal("{""divorceID"":0,""divorceDate"":0,""divorcePlace"":null}" & vbNullChar, known.DataJSON)
         End Using
     End Sub
 

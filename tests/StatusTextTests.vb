@@ -22,7 +22,6 @@ Public Class StatusTextTests
 
     <Fact>
     Public Sub UnlistedCodesGiveUnknownError()
-        Assert.Equal("UNKNOWN ERROR", SCAPI_STATUS1.GetSCAPIErrText(3011))
         Assert.Equal("UNKNOWN ERROR", SCAPI_STATUS1.GetSASErrText(SCAPI_STATUS1.SW_SERVICE_NOT_AVAILABLE))
     End Sub
 

@@ -1,5 +1,3 @@
-Imports System
-
 Namespace My.Resources
 
     '''<summary>

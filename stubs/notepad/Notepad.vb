@@ -1,7 +1,7 @@
 ' Stand-in for notepad.exe: shows the text file named on its command line in a window. A Windows
 ' path is read as it is, or with its backslashes as folder separators; where the runtime that
 ' started it dropped the backslashes, the file below the current folder whose path without
-' separators matches is shown.
+' separators matches is shown. A file it can't find ends it with an error, before any window.
 Imports System.IO
 
 Module Notepad
@@ -15,7 +15,7 @@ Module Notepad
             path = Directory.EnumerateFiles(".", "*", SearchOption.AllDirectories).FirstOrDefault(Function(f) Flat(f.Substring(2)) = wanted)
         End If
         Dim page As New TextBox With {.Multiline = True, .ReadOnly = True, .Dock = DockStyle.Fill, .ScrollBars = ScrollBars.Both}
-        If path IsNot Nothing Then page.Text = File.ReadAllText(path)
+        page.Text = File.ReadAllText(path)
         Dim window As New Form With {.Text = name & " - Notepad", .Width = 700, .Height = 500}
         window.Controls.Add(page)
         Application.Run(window)
