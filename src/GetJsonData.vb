@@ -35,7 +35,7 @@ Public Class GetJsonData
                             "Status Code = [ " & status & " ] " & scapi_stt.GetStatus(status), Me.Text & " ตรวจสอบเครื่องอ่านบัตร")
             Me.Close()
         End If
-        If list_Reader.Length = 1 Then
+        If ComboBox1.Items.Count = 1 Then
             ComboBox1.SelectedIndex = 0
             ComboBox2.SelectedIndex = 0
         End If
@@ -144,11 +144,13 @@ Public Class GetJsonData
             returnCode = SCAPI.AMI_REQUEST("", byteData, byteData.Length, reply9080, reply_alloc_size, reply_size, timeout, status)
             TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "********** Button2Click-2. AMI_REQUEST **********"
             If returnCode <> 0 Then
+                Marshal.FreeHGlobal(reply9080)
                 TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "AMI_REQUEST Not work...[returnCode=" & returnCode.ToString & "] [status=" & status.ToString & "] server may Not open"
             Else
                 TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "AMI_REQUEST.. returnCode=[" & returnCode.ToString & "] "
                 Dim output(reply_size) As Byte
                 Marshal.Copy(reply9080, output, 0, reply_size)
+                Marshal.FreeHGlobal(reply9080)
                 rc9080 = New SCAPI.Recive9080(output)
                 TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "********** Button2Click-3. SCAPI.Recive9080 **********"
                 If rc9080.ReturnStatus5 <> "00000" Then
@@ -285,12 +287,14 @@ Public Class GetJsonData
             returnCode = SCAPI.AMI_REQUEST("", byteData, byteData.Length, reply9081, reply_alloc_size, reqdata1_size, timeout, status)
             TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "********** Button3Click-2. AMI_REQUEST **********"
             If returnCode <> 0 Then
+                Marshal.FreeHGlobal(reply9081)
                 TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "AMI_REQUEST 9081 Server not responce [returnCode=" & returnCode.ToString & "] [status=" & status.ToString & "]"
                 MessageBox.Show("คำขอ รหัส9081 Server ข้อมูลบัตรประจำตัวประชาชน ไม่ตอบสนอง (สถานะ " & status.ToString & ") โปรดตรวจสอบ..", "Button3Click")
             Else
                 TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "AMI_REQUEST 9081 Server responce [status=" & status.ToString & "]"
                 Dim output(reqdata1_size) As Byte
                 Marshal.Copy(reply9081, output, 0, reqdata1_size)
+                Marshal.FreeHGlobal(reply9081)
                 rc9081 = New SCAPI.Recive9081(output)
                 TextBoxTKey.Text = rc9081.TKey32
                 TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "********** Button3Click-3. Recive9081 **********"
@@ -373,8 +377,9 @@ Public Class GetJsonData
             TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & Environment.NewLine
             Dim output(recv) As Byte
             Marshal.Copy(reply5000, output, 0, recv)
+            Marshal.FreeHGlobal(reply5000)
             Dim rc5000 As New SCAPI.Recive5000(output)
-            TextBoxOutput.Text = "******************************" & Environment.NewLine
+            TextBoxOutput.Text = TextBoxOutput.Text & "******************************" & Environment.NewLine
             TextBoxOutput.Text = TextBoxOutput.Text & "Action: " + rc5000.ReActioCode4
             TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine
             TextBoxOutput.Text = TextBoxOutput.Text & "Office: " & OfficeCode
@@ -398,7 +403,7 @@ Public Class GetJsonData
             TextBoxOutput.Text = TextBoxOutput.Text & "Data JSON: " & Environment.NewLine & rc5000.DataJSON & ">"
             TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & " "
             Dim serverscript = txtServerScript.Text
-            Dim postData As String = "PersonalID=" & TextBoxPIDex.Text.Trim & "&data=" & rc5000.DataJSON
+            Dim postData As String = "PersonalID=" & TextBoxPIDex.Text.Trim & "&data=" & Uri.EscapeDataString(rc5000.DataJSON)
             MessageBox.Show("1..datajson=" & postData, "ButtonSend5000Click")
             Dim request As System.Net.WebRequest
             request = System.Net.WebRequest.Create(serverscript)
@@ -418,6 +423,7 @@ Public Class GetJsonData
             response.Close()
             MessageBox.Show("2..datajson=" & responseFromServer, "ButtonSend5000Click")
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "ButtonSend5000Click")
         End Try
     End Sub
 
@@ -437,6 +443,7 @@ Public Class GetJsonData
             TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine
             Dim output(recv) As Byte
             Marshal.Copy(reply5000, output, 0, recv)
+            Marshal.FreeHGlobal(reply5000)
             Dim rc5000 As New SCAPI.Recive5000(output)
             TextBoxOutput.Text = TextBoxOutput.Text & "******************************" & Environment.NewLine
             TextBoxOutput.Text = TextBoxOutput.Text & "Action: " + rc5000.ReActioCode4
@@ -445,9 +452,11 @@ Public Class GetJsonData
             TextBoxOutput.Text = TextBoxOutput.Text & ", Service: " & ServiceCode
             TextBoxOutput.Text = TextBoxOutput.Text & ", PID: " & PID
             TextBoxOutput.Text = TextBoxOutput.Text & ", ReturnCode: " & returnCode.ToString & ", Status: "
-            If scapi_stt.GetStatus(status).Substring(0, "Unknow Status".Length) = "Unknow Status" Then
-                ami_stt.GetStatus(status)
+            Dim rstatus As String = scapi_stt.GetStatus(status)
+            If rstatus.Substring(0, "Unknow Status".Length) = "Unknow Status" Then
+                rstatus = ami_stt.GetStatus(status)
             End If
+            TextBoxOutput.Text = TextBoxOutput.Text & rstatus
             Dim dataReturn As String = ""
             If rc5000.DataJSON.Trim.Length > 2 Then dataReturn = rc5000.DataJSON
             TextBoxOutput.Text = TextBoxOutput.Text & ", ReturnStatus: " + rc5000.ReturnStatus5
@@ -456,6 +465,7 @@ Public Class GetJsonData
             TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine
             Return dataReturn
         Catch ex As Exception
+            TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "Send5000AMI Exception message [" & ex.Message & "]"
             Return ""
         End Try
 
@@ -466,6 +476,7 @@ Public Class GetJsonData
             lblLogOpen.Visible = False
             Timer1.Stop()
             TextBoxPIDex.Text = ""
+            inputPID = ""
             lbl_ok_status.Visible = False
             numlogrec = numlogrec + 1
             If numlogrec > 20 Then
@@ -582,6 +593,10 @@ Public Class GetJsonData
                             returnCode = SCAPI.EnvelopeGMSx(0, rmacBk, rmacBkLen, envVerify, envVerifyLen, status)
                             TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "********** Button6_Click-grantAccessLKbyCARD-10. EnvelopeGMSx **********"
                             TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "EnvelopeGMSx [returnCode=" & returnCode.ToString & "]"
+                            If returnCode <> 0 Then
+                                MessageBox.Show("Envelop Not work", "grantAccessLKbyCARD")
+                                Exit Try
+                            End If
                             returnCode = 99
                             status = -99
                             Dim timeout As Integer = 1000
@@ -595,12 +610,14 @@ Public Class GetJsonData
                             returnCode = SCAPI.AMI_REQUEST("", byteData, byteData.Length, reply5090, reply_alloc_size, reply_size, timeout, status)
                             TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "********** Button6_Click-grantAccessLKbyCARD-11. AMI_REQUEST **********"
                             If returnCode <> 0 Then
+                                Marshal.FreeHGlobal(reply5090)
                                 TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "AMI_REQUEST 5090 not responce [returnCode=" & returnCode.ToString & "]"
                                 MessageBox.Show("คำขอ รหัส5090 ไม่ตอบสนอง รหัส=" & returnCode.ToString & " สถานะ=" & status.ToString & " สภานะAMI=" & ami_stt.GetStatus(status), "grantAccessLKbyCARD")
                             Else
                                 TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "AMI_REQUEST 5090 responce [reply_size=" & reply_size.ToString & "]"
                                 Dim output(reply_size) As Byte
                                 Marshal.Copy(reply5090, output, 0, reply_size)
+                                Marshal.FreeHGlobal(reply5090)
                                 Dim rc5090 = New SCAPI.Recive5090(output)
                                 TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "********** Button6_Click-grantAccessLKbyCARD-12. Recive5090 **********"
                                 If rc5090.ReturnStatus5 <> 0 Then
@@ -725,10 +742,12 @@ Public Class GetJsonData
                                         status = -99
                                         returnCode = SCAPI.AMI_REQUEST("", byteData, byteData.Length, reply5090, reply_alloc_size, reqdata1_size, timeout, status)
                                         If returnCode <> 0 Then
+                                            Marshal.FreeHGlobal(reply5090)
                                             TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "5090 rc=" & returnCode.ToString & " st=" & status.ToString
                                         Else
                                             Dim output(reqdata1_size) As Byte
                                             Marshal.Copy(reply5090, output, 0, reqdata1_size)
+                                            Marshal.FreeHGlobal(reply5090)
                                             Dim rc5090 = New SCAPI.Recive5090(output)
                                             If rc5090.ReturnStatus5 <> 0 Then
                                                 TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "5090 rs=" & rc5090.ReturnStatus5
@@ -912,7 +931,7 @@ Public Class GetJsonData
             datastr_00023_01_027 = Send5000AMI("00023", "01", "027", TextBoxPIDex.Text.Trim)
             TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "-----code 00023-01-027 address INFO [" & datastr_00023_01_027 & "]"
             Dim serverscript = txtServerScript.Text
-            Dim postData As String = $"{"PersonalID="}{TextBoxPIDex.Text.Trim}{"&persinfo="}{datastr_00023_01_001}{"&marrinfo="}{datastr_00023_01_005}{"&wifeinfo="}{datastr_00023_01_01}{"&addrinfo="}{datastr_00023_01_027}{"&fatherinfo="}{datastr_00023_01_002}{"&fathermarrinfo="}{datastr_00023_01_005_father}{"&motherinfo="}{datastr_00023_01_003}{"&divorceinfo="}{datastr_00023_01_006}"
+            Dim postData As String = $"{"PersonalID="}{TextBoxPIDex.Text.Trim}{"&persinfo="}{Uri.EscapeDataString(datastr_00023_01_001)}{"&marrinfo="}{Uri.EscapeDataString(datastr_00023_01_005)}{"&wifeinfo="}{Uri.EscapeDataString(datastr_00023_01_01)}{"&addrinfo="}{Uri.EscapeDataString(datastr_00023_01_027)}{"&fatherinfo="}{Uri.EscapeDataString(datastr_00023_01_002)}{"&fathermarrinfo="}{Uri.EscapeDataString(datastr_00023_01_005_father)}{"&motherinfo="}{Uri.EscapeDataString(datastr_00023_01_003)}{"&divorceinfo="}{Uri.EscapeDataString(datastr_00023_01_006)}"
             Dim request As System.Net.WebRequest
             request = System.Net.WebRequest.Create(serverscript)
             request.Method = "POST"
@@ -957,8 +976,8 @@ Public Class GetJsonData
                         msgStr = "Error!!! Nothing responce from Server.."
                     End If
                     If msgStr.Trim.Length > 0 Then
-                        lbl_ok_status.Text = "ผ่าน"
-                        lbl_ok_status.BackColor = Color.Green
+                        lbl_ok_status.Text = "ไม่ผ่าน"
+                        lbl_ok_status.BackColor = Color.Red
                         lbl_ok_status.Visible = True
                         Call MessageBox.Show(msgStr, "Button8Click-responseFromServer")
                     End If
@@ -999,23 +1018,27 @@ Public Class GetJsonData
         Dim serverscript = txtServerScript.Text
         Dim postData As String = "PersonalID=1100000000001&data={""titleCode"" : 3,""titleDesc"":""นาย"",""titleName"":""นาย"",""titleSex"":1,""firstName"":""สมชาย"",""middleName"":"" "",""lastName"":""ใจดี"",""genderCode"":1,""genderDesc"":""ชาย"",""dateOfBirth"":25090407,""nationalityCode"":99,""nationalityDesc"":""ไทย"",""ownerStatusDesc"":""เจ้าบ้าน"",""statusOfPersonCode"":0,""statusOfPersonDesc"":""บุคคลนี้มีภูมิลำเนาอยู่ในบ้านนี้"",""dateOfMoveIn"":25600116,""age"":52,""fatherPersonalID"":1100000000002,""fatherName"":""สมศักดิ์"",""fatherNationalityCode"":99,""fatherNationalityDesc"":""ไทย"",""motherPersonalID"":1100000000003,""motherName"":""สมศรี"",""motherNationalityCode"":99,""motherNationalityDesc"":""ไทย"",""fullnameAndRank"":""นายสมชาย ใจดี""}"
         MessageBox.Show("1..datajson=" & postData, "Button9_Click")
-        Dim request As System.Net.WebRequest
-        request = System.Net.WebRequest.Create(serverscript)
-        request.Method = "POST"
-        Dim byteArray As Byte() = Encoding.UTF8.GetBytes(postData)
-        request.ContentType = "application/x-www-form-urlencoded"
-        request.ContentLength = byteArray.Length
-        Dim dataStream As System.IO.Stream = request.GetRequestStream
-        dataStream.Write(byteArray, 0, byteArray.Length)
-        dataStream.Close()
-        Dim response As System.Net.WebResponse = request.GetResponse
-        dataStream = response.GetResponseStream
-        Dim reader As New System.IO.StreamReader(dataStream, System.Text.Encoding.GetEncoding(874))
-        Dim responseFromServer As String = reader.ReadToEnd()
-        reader.Close()
-        dataStream.Close()
-        response.Close()
-        MessageBox.Show("2..datajson=" & responseFromServer, "Button9_Click")
+        Try
+            Dim request As System.Net.WebRequest
+            request = System.Net.WebRequest.Create(serverscript)
+            request.Method = "POST"
+            Dim byteArray As Byte() = Encoding.UTF8.GetBytes(postData)
+            request.ContentType = "application/x-www-form-urlencoded"
+            request.ContentLength = byteArray.Length
+            Dim dataStream As System.IO.Stream = request.GetRequestStream
+            dataStream.Write(byteArray, 0, byteArray.Length)
+            dataStream.Close()
+            Dim response As System.Net.WebResponse = request.GetResponse
+            dataStream = response.GetResponseStream
+            Dim reader As New System.IO.StreamReader(dataStream, System.Text.Encoding.GetEncoding(874))
+            Dim responseFromServer As String = reader.ReadToEnd()
+            reader.Close()
+            dataStream.Close()
+            response.Close()
+            MessageBox.Show("2..datajson=" & responseFromServer, "Button9_Click")
+        Catch ex As Exception
+            MessageBox.Show(ex.Message, "Button9_Click")
+        End Try
     End Sub
 
     Private Sub Button11_Click(sender As Object, e As EventArgs) Handles Button11.Click
@@ -1158,7 +1181,7 @@ Public Class GetJsonData
             Else
                 Call grantAccessLKbyCARD(sender, e)
             End If
-        Else
+        ElseIf Not lblLOGINmsg.Visible Then
             TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "********** Button6_Click-1. Application need to login before.. **********"
             MessageBox.Show("โปรด Login เข้าระบบก่อน..", "Button6_Click")
         End If

@@ -104,6 +104,22 @@ Friend Module FormDriver
         Return folder
     End Function
 
+    ''' <summary>A copy of the registry folder: each triple is a record's path in it, a text and what replaces it.</summary>
+    Public Function RegistryWith(ParamArray changes() As String) As String
+        Dim source = Path.Combine(StubsDir, "registry")
+        Dim folder = Path.Combine(Path.GetTempPath(), "renroza-registry-" & Guid.NewGuid().ToString("N"))
+        For Each file In Directory.GetFiles(source, "*", SearchOption.AllDirectories)
+            Dim copy = Path.Combine(folder, file.Substring(source.Length + 1))
+            Directory.CreateDirectory(Path.GetDirectoryName(copy))
+            IO.File.Copy(file, copy)
+        Next
+        For i = 0 To changes.Length - 1 Step 3
+            Dim record = Path.Combine(folder, changes(i))
+            IO.File.WriteAllText(record, IO.File.ReadAllText(record).Replace(changes(i + 1), changes(i + 2)))
+        Next
+        Return folder
+    End Function
+
     Public Function CardText(reader As String) As String
         Return File.ReadAllText(Path.Combine(StubsDir, "readers", reader))
     End Function

@@ -10,6 +10,20 @@ Public Class GetJsonDataTests
         Return File.ReadAllText(Path.Combine(StubsDir, "serverscript", "received", pid & ".json"))
     End Function
 
+    ''' <summary>A server script on this machine that answers one post with the text given; returns its address.</summary>
+    Private Shared Function Answering(text As String) As String
+        Dim listener As New Net.HttpListener()
+        listener.Prefixes.Add("http://127.0.0.1:8799/")
+        listener.Start()
+        listener.BeginGetContext(Sub(result)
+                                     Dim context = listener.EndGetContext(result)
+                                     Dim answer = System.Text.Encoding.ASCII.GetBytes(text)
+                                     context.Response.Close(answer, True)
+                                     listener.Close()
+                                 End Sub, Nothing)
+        Return "http://127.0.0.1:8799/serverscript"
+    End Function
+
     Private Shared Sub ReadCitizensCard(f As GetJsonData)
         Assert.Empty(WithDialogs(Sub() CallHandler(f, "Button6_Click", f.Button6, EventArgs.Empty)))
     End Sub
@@ -51,6 +65,10 @@ Public Class GetJsonDataTests
 
             CallHandler(f, "Timer1_Tick")
             Assert.False(f.lbl_ok_status.Visible)
+
+            WithSetting("AMI_REGISTRY", RegistryWith("027/" & Citizen & ".json", "ถนนพหลโยธิน", "ถนนพหลโยธิน & วิภาวดี"), Sub() ReadCitizensCard(f))
+            Assert.Equal("ผ่าน", f.lbl_ok_status.Text)
+            Assert.Contains("""roadDesc"": ""ถนนพหลโยธิน & วิภาวดี""", Received(Citizen))
         End Using
     End Sub
 
@@ -73,6 +91,10 @@ Public Class GetJsonDataTests
             Assert.Contains("""fatherinfo"": {""titleCode"": """", ""titleDesc"": """", ""titleName"": """", ""titleSex"": """", ""firstName"": ""มานะ""", kept)
             Assert.Contains("""genderDesc"": ""ชาย""", kept)
             Assert.Contains("""motherinfo"": {""titleCode"": """", ""titleDesc"": """", ""titleName"": """", ""titleSex"": """", ""firstName"": ""มานี""", kept)
+
+            ReadCitizensCard(f)
+            Assert.Equal(Citizen, f.TextBoxPIDex.Text)
+            Assert.Empty(WithDialogs(Sub() CallHandler(f, "TextBoxPIDex_Click", f.TextBoxPIDex, EventArgs.Empty), Typed("")).Skip(1))
         End Using
     End Sub
 
@@ -83,7 +105,7 @@ Public Class GetJsonDataTests
             Dim boxes = WithDialogs(Sub() CallHandler(f, "Button8_Click", f.Button8, EventArgs.Empty))
             Assert.Contains("ReturnStatus: 00000", f.TextBoxOutput.Text)
             Assert.Contains("""firstName"":""สมชาย""", f.TextBoxOutput.Text)
-            Assert.Contains("1..datajson=PersonalID=" & Citizen & "&data={""titleCode"":3", boxes(1))
+            Assert.Contains("1..datajson=PersonalID=" & Citizen & "&data=" & Uri.EscapeDataString("{""titleCode"":3"), boxes(1))
             Assert.Contains("2..datajson=msg=บันทึกข้อมูลเรียบร้อย&err=0", boxes(2))
         End Using
     End Sub
@@ -213,6 +235,12 @@ Public Class GetJsonDataTests
             Assert.Single(boxes)
             Assert.False(f.lbl_ok_status.Visible)
             Assert.Contains("Try Exception message", f.TextBoxOutput.Text)
+
+            f.txtServerScript.Text = Answering("msg=refused&err=2")
+            boxes = WithDialogs(Sub() CallHandler(f, "Button6_Click", f.Button6, EventArgs.Empty))
+            Assert.Contains("refused", boxes.Single())
+            Assert.Equal("ไม่ผ่าน", f.lbl_ok_status.Text)
+            Assert.Equal(Drawing.Color.Red, f.lbl_ok_status.BackColor)
         End Using
     End Sub
 
