@@ -17,15 +17,14 @@ Public Class JsonPost
             webClient.Headers("content-type") = "application/json"
 
             Dim byRequest As Byte()
-            ' Encoding.Default is the system ANSI code page, so characters outside it are lost
-            ' before the request is sent.
-            Dim dataToPost As Byte() = Encoding.Default.GetBytes(JsonConvert.SerializeObject(dictData, Formatting.Indented))
+            Dim dataToPost As Byte() = Encoding.UTF8.GetBytes(JsonConvert.SerializeObject(dictData, Formatting.Indented))
             byRequest = webClient.UploadData(urlToPost, "post", dataToPost)
             System.Console.WriteLine(Encoding.Default.GetString(byRequest))
             webClient.Dispose()
             Return True
         Catch ex As Exception
             System.Console.WriteLine(ex.Message)
+            webClient.Dispose()
             Return False
         End Try
     End Function

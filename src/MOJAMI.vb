@@ -125,8 +125,11 @@ Public Class MOJAMI
 
             Else
                 msgBox.Text = msgBox.Text + Environment.NewLine + "[" & returnCode.ToString & "] " & status.ToString
+                Exit Sub
             End If
         Catch ex As Exception
+            msgBox.Text = msgBox.Text + Environment.NewLine + ex.Message
+            Exit Sub
         End Try
         msgBox.Text = "Read Card Successed.. " + Environment.NewLine
         msgBox.Text = msgBox.Text + "PID : " & U_PID & " , CID : " & U_CID
@@ -156,10 +159,12 @@ Public Class MOJAMI
 
             returnCode = SCAPI.AMI_REQUEST("", data9080, data9080.Length, rcvd_data, rcvd_bfsize, rcvd_len, timeout, status)
             If returnCode <> 0 Then
+                Marshal.FreeHGlobal(rcvd_data)
                 msgBox.Text = msgBox.Text + Environment.NewLine + "[rc=" & returnCode & "] [st=" & status.ToString & "]"
             Else
                 Dim resp_data(rcvd_len) As Byte
                 Marshal.Copy(rcvd_data, resp_data, 0, rcvd_len)
+                Marshal.FreeHGlobal(rcvd_data)
 
                 rc9080 = New SCAPI.Recive9080(resp_data)
 
@@ -171,6 +176,7 @@ Public Class MOJAMI
                 End If
             End If
         Catch ex As Exception
+            msgBox.Text = msgBox.Text + Environment.NewLine + ex.Message
         End Try
 
         msgBox.Text = msgBox.Text + Environment.NewLine + "X-KEY : " & U_XKEY
@@ -196,7 +202,7 @@ Public Class MOJAMI
             returnCode = SCAPI_OPE.GetInfoADM(info, info_size, pinfunc_size, pinfunc, status)
             If pinfunc_size = 0 Then
                 msgBox.Text = msgBox.Text + Environment.NewLine + "Cannot PIN Function"
-                Exit Try
+                Exit Sub
             End If
 
             returnCode = 99
@@ -208,7 +214,7 @@ Public Class MOJAMI
                 If status = 1001 Then
                     msgBox.Text = msgBox.Text + Environment.NewLine + "PIN Incorrect try = " & pin_left.ToString
                 End If
-                Exit Try
+                Exit Sub
             End If
 
             Dim match_index As Integer = 0
@@ -226,12 +232,12 @@ Public Class MOJAMI
             returnCode = SCAPI_OPE.GetMatchStatus(rand_number, match_index, xkey_val, xkey_size, Gm_val, Gm_bfsize, Gm_size, status)
             If returnCode <> 0 Then
                 msgBox.Text = msgBox.Text + Environment.NewLine + "Get Match Status Error " + status.ToString
-                Exit Try
+                Exit Sub
             End If
             Dim matchStatus As Integer = 1
             If Gm_size <> matchStatus Then
                 msgBox.Text = msgBox.Text + Environment.NewLine + "Match Status not match " + Gm_size.ToString
-                Exit Try
+                Exit Sub
             End If
             GET_MATCH = Gm_val
             Dim output_val As String = Space(255)
@@ -242,11 +248,12 @@ Public Class MOJAMI
 
             If returnCode <> 0 Then
                 msgBox.Text = msgBox.Text + Environment.NewLine + "Envelop not work"
-                Exit Try
+                Exit Sub
             End If
             EGMX = output_val
         Catch ex As Exception
             MessageBox.Show(ex.Message, CType(sender, Button).Text, MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
+            Exit Sub
         End Try
 
         msgBox.Text = msgBox.Text + Environment.NewLine + "Get Match : " & GET_MATCH
@@ -268,10 +275,12 @@ Public Class MOJAMI
             status = -99
             returnCode = SCAPI.AMI_REQUEST("", data9081, data9081.Length(), rcvd_data, rcvd_bfsize, rcvd_len, timeout, status)
             If returnCode <> 0 Then
+                Marshal.FreeHGlobal(rcvd_data)
                 msgBox.Text = msgBox.Text + Environment.NewLine + "[rc=" & status.ToString & "]"
             Else
                 Dim resp_data(rcvd_len) As Byte
                 Marshal.Copy(rcvd_data, resp_data, 0, rcvd_len)
+                Marshal.FreeHGlobal(rcvd_data)
                 rc9081 = New SCAPI.Recive9081(resp_data)
 
                 T_KEY = rc9081.TKey32
@@ -321,6 +330,11 @@ Public Class MOJAMI
 
             Dim resp_data(rcvd_len) As Byte
             Marshal.Copy(rcvd_data, resp_data, 0, rcvd_len)
+            Marshal.FreeHGlobal(rcvd_data)
+            If returnCode <> 0 Then
+                msgBox.Text = msgBox.Text + Environment.NewLine + "[rc=" & returnCode & "] [st=" & status & "]"
+                Exit Sub
+            End If
             Dim rc5000 As SCAPI.Recive5000 = New SCAPI.Recive5000(resp_data)
             pData001 = rc5000.DataJSON
 
@@ -337,6 +351,11 @@ Public Class MOJAMI
 
             Dim resp_data_027(rcvd_len) As Byte
             Marshal.Copy(rcvd_data_027, resp_data_027, 0, rcvd_len)
+            Marshal.FreeHGlobal(rcvd_data_027)
+            If returnCode <> 0 Then
+                msgBox.Text = msgBox.Text + Environment.NewLine + "[rc=" & returnCode & "] [st=" & status & "]"
+                Exit Sub
+            End If
             Dim rc5000_027 As SCAPI.Recive5000 = New SCAPI.Recive5000(resp_data_027)
             pData027 = rc5000_027.DataJSON
 
@@ -358,67 +377,71 @@ Public Class MOJAMI
 
     Private Function GetData001(pData001 As String, pData027 As String) As myPeople
         Dim p As myPeople = New myPeople
-        pData001 = pData001.Replace("{", "").Replace("}", "")
-        Dim tmp() As String = pData001.Split(",")
+        Dim tmp() As String = JsonValues(pData001)
         p.peopleId = txtSearchPID.Text.Trim
-        p.titleCode = tmp(0).Split(":")(1).Replace("""", "")
-        p.titleDesc = tmp(1).Split(":")(1).Replace("""", "")
-        p.titleName = tmp(2).Split(":")(1).Replace("""", "")
-        p.titleSex = tmp(3).Split(":")(1).Replace("""", "")
-        p.firstName = tmp(4).Split(":")(1).Replace("""", "")
-        p.middleName = tmp(5).Split(":")(1).Replace("""", "")
-        p.lastName = tmp(6).Split(":")(1).Replace("""", "")
-        p.genderCode = tmp(7).Split(":")(1).Replace("""", "")
-        p.genderDesc = tmp(8).Split(":")(1).Replace("""", "")
-        p.dateOfBirth = tmp(9).Split(":")(1).Replace("""", "")
+        p.titleCode = tmp(0)
+        p.titleDesc = tmp(1)
+        p.titleName = tmp(2)
+        p.titleSex = tmp(3)
+        p.firstName = tmp(4)
+        p.middleName = tmp(5)
+        p.lastName = tmp(6)
+        p.genderCode = tmp(7)
+        p.genderDesc = tmp(8)
+        p.dateOfBirth = tmp(9)
         Dim tt = p.dateOfBirth
-        Dim yy As String = tt.Substring(0, 4)
-        Dim mm As String = ConvertToTH(tt.Substring(4, 2))
-        Dim dd As String = CLng(tt.Substring(6, 2))
-        p.dateOfBirth = dd & " " & mm & " " & yy
-        p.nationalityCode = tmp(10).Split(":")(1).Replace("""", "")
-        p.nationalityDesc = tmp(11).Split(":")(1).Replace("""", "")
-        p.ownerStatusDesc = tmp(12).Split(":")(1).Replace("""", "")
-        p.statusOfPersonCode = tmp(13).Split(":")(1).Replace("""", "")
-        p.statusOfPersonDesc = tmp(14).Split(":")(1).Replace("""", "")
-        p.dateOfMoveIn = tmp(15).Split(":")(1).Replace("""", "")
-        p.ddOfMoveIn = CLng(p.dateOfMoveIn.Substring(6, 2))
-        p.mmOfMoveIn = ConvertToTH(p.dateOfMoveIn.Substring(4, 2))
-        p.yyyyOfMoveIn = p.dateOfMoveIn.Substring(0, 4)
-        p.age = tmp(16).Split(":")(1).Replace("""", "")
-        p.fatherPersonalID = tmp(17).Split(":")(1).Replace("""", "")
-        p.fatherName = tmp(18).Split(":")(1).Replace("""", "")
-        p.fatherNationalityCode = tmp(19).Split(":")(1).Replace("""", "")
-        p.fatherNationalityDesc = tmp(20).Split(":")(1).Replace("""", "")
-        p.motherPersonalID = tmp(21).Split(":")(1).Replace("""", "")
-        p.motherName = tmp(22).Split(":")(1).Replace("""", "")
-        p.motherNationalityCode = tmp(23).Split(":")(1).Replace("""", "")
-        p.motherNationalityDesc = tmp(24).Split(":")(1).Replace("""", "")
-        p.fullnameAndRank = tmp(25).Split(":")(1).Replace("""", "")
+        If tt = "null" Then
+            p.dateOfBirth = ""
+        Else
+            Dim yy As String = tt.Substring(0, 4)
+            Dim mm As String = ConvertToTH(tt.Substring(4, 2))
+            Dim dd As String = CLng(tt.Substring(6, 2))
+            p.dateOfBirth = dd & " " & mm & " " & yy
+        End If
+        p.nationalityCode = tmp(10)
+        p.nationalityDesc = tmp(11)
+        p.ownerStatusDesc = tmp(12)
+        p.statusOfPersonCode = tmp(13)
+        p.statusOfPersonDesc = tmp(14)
+        p.dateOfMoveIn = tmp(15)
+        If p.dateOfMoveIn <> "null" Then
+            p.ddOfMoveIn = CLng(p.dateOfMoveIn.Substring(6, 2))
+            p.mmOfMoveIn = ConvertToTH(p.dateOfMoveIn.Substring(4, 2))
+            p.yyyyOfMoveIn = p.dateOfMoveIn.Substring(0, 4)
+        End If
+        p.age = tmp(16)
+        p.fatherPersonalID = tmp(17)
+        p.fatherName = tmp(18)
+        p.fatherNationalityCode = tmp(19)
+        p.fatherNationalityDesc = tmp(20)
+        p.motherPersonalID = tmp(21)
+        p.motherName = tmp(22)
+        p.motherNationalityCode = tmp(23)
+        p.motherNationalityDesc = tmp(24)
+        p.fullnameAndRank = tmp(25)
 
         'address
-        pData027 = pData027.Replace("{", "").Replace("}", "")
-        Dim tmp2() As String = pData027.Split(",")
+        Dim tmp2() As String = JsonValues(pData027)
 
-        p.houseID = tmp2(0).Split(":")(1).Replace("""", "")
-        p.houseNo = tmp2(1).Split(":")(1).Replace("""", "")
-        p.houseType = tmp2(2).Split(":")(1).Replace("""", "")
-        p.houseTypeDesc = tmp2(3).Split(":")(1).Replace("""", "")
-        p.villageNo = tmp2(4).Split(":")(1).Replace("""", "")
-        p.alleyWayCode = tmp2(5).Split(":")(1).Replace("""", "")
-        p.alleyWayDesc = tmp2(6).Split(":")(1).Replace("""", "")
-        p.alleyCode = tmp2(7).Split(":")(1).Replace("""", "")
-        p.alleyDesc = tmp2(8).Split(":")(1).Replace("""", "")
-        p.roadCode = tmp2(9).Split(":")(1).Replace("""", "")
-        p.roadDesc = tmp2(10).Split(":")(1).Replace("""", "")
-        p.subdistrictCode = tmp2(11).Split(":")(1).Replace("""", "")
-        p.subdistrictDesc = tmp2(12).Split(":")(1).Replace("""", "")
-        p.districtCode = tmp2(13).Split(":")(1).Replace("""", "")
-        p.districtDesc = tmp2(14).Split(":")(1).Replace("""", "")
-        p.provinceCode = tmp2(15).Split(":")(1).Replace("""", "")
-        p.provinceDesc = tmp2(16).Split(":")(1).Replace("""", "")
-        p.rcodeCode = tmp2(17).Split(":")(1).Replace("""", "")
-        p.rcodeDesc = tmp2(18).Split(":")(1).Replace("""", "")
+        p.houseID = tmp2(0)
+        p.houseNo = tmp2(1)
+        p.houseType = tmp2(2)
+        p.houseTypeDesc = tmp2(3)
+        p.villageNo = tmp2(4)
+        p.alleyWayCode = tmp2(5)
+        p.alleyWayDesc = tmp2(6)
+        p.alleyCode = tmp2(7)
+        p.alleyDesc = tmp2(8)
+        p.roadCode = tmp2(9)
+        p.roadDesc = tmp2(10)
+        p.subdistrictCode = tmp2(11)
+        p.subdistrictDesc = tmp2(12)
+        p.districtCode = tmp2(13)
+        p.districtDesc = tmp2(14)
+        p.provinceCode = tmp2(15)
+        p.provinceDesc = tmp2(16)
+        p.rcodeCode = tmp2(17)
+        p.rcodeDesc = tmp2(18)
 
         p.address = If(p.houseNo = "null", "", p.houseNo & " ")
         p.address &= If(p.villageNo = "0", "", "หมู่ที่ " & p.villageNo & " ")
@@ -436,6 +459,11 @@ Public Class MOJAMI
 
         p.getGetDate = ddNow & " " & mmNow & " " & yyyy
         Return p
+    End Function
+
+    ''' <summary>The values of a Linkage Center JSON record in their order, a null as "null".</summary>
+    Private Function JsonValues(pData As String) As String()
+        Return Linq.JObject.Parse(pData.TrimEnd(ChrW(0), " "c)).Properties().Select(Function(f) If(f.Value.Type = Linq.JTokenType.Null, "null", f.Value.ToString())).ToArray()
     End Function
 
     Private Sub Button4_Click(sender As Object, e As EventArgs) Handles Button4.Click
@@ -524,6 +552,11 @@ Public Class MOJAMI
 
             Dim resp_data(rcvd_len) As Byte
             Marshal.Copy(rcvd_data, resp_data, 0, rcvd_len)
+            Marshal.FreeHGlobal(rcvd_data)
+            If returnCode <> 0 Then
+                Label12.Text = Label12.Text & " [rc=" & returnCode & "] [st=" & status & "]"
+                Return False
+            End If
             Dim rc5000 As SCAPI.Recive5000 = New SCAPI.Recive5000(resp_data)
             pData001 = rc5000.DataJSON
 
@@ -540,6 +573,11 @@ Public Class MOJAMI
 
             Dim resp_data_027(rcvd_len) As Byte
             Marshal.Copy(rcvd_data_027, resp_data_027, 0, rcvd_len)
+            Marshal.FreeHGlobal(rcvd_data_027)
+            If returnCode <> 0 Then
+                Label12.Text = Label12.Text & " [rc=" & returnCode & "] [st=" & status & "]"
+                Return False
+            End If
             Dim rc5000_027 As SCAPI.Recive5000 = New SCAPI.Recive5000(resp_data_027)
             pData027 = rc5000_027.DataJSON
 
@@ -612,6 +650,11 @@ Public Class MOJAMI
 
             Dim resp_data(rcvd_len) As Byte
             Marshal.Copy(rcvd_data, resp_data, 0, rcvd_len)
+            Marshal.FreeHGlobal(rcvd_data)
+            If returnCode <> 0 Then
+                Label12.Text = Label12.Text & " [rc=" & returnCode & "] [st=" & status & "]"
+                Return False
+            End If
             Dim rc5000 As SCAPI.Recive5000 = New SCAPI.Recive5000(resp_data)
             pData002 = rc5000.DataJSON
 
@@ -682,6 +725,11 @@ Public Class MOJAMI
 
             Dim resp_data(rcvd_len) As Byte
             Marshal.Copy(rcvd_data, resp_data, 0, rcvd_len)
+            Marshal.FreeHGlobal(rcvd_data)
+            If returnCode <> 0 Then
+                Label12.Text = Label12.Text & " [rc=" & returnCode & "] [st=" & status & "]"
+                Return False
+            End If
             Dim rc5000 As SCAPI.Recive5000 = New SCAPI.Recive5000(resp_data)
             pData007 = rc5000.DataJSON
 
@@ -752,6 +800,11 @@ Public Class MOJAMI
 
             Dim resp_data(rcvd_len) As Byte
             Marshal.Copy(rcvd_data, resp_data, 0, rcvd_len)
+            Marshal.FreeHGlobal(rcvd_data)
+            If returnCode <> 0 Then
+                Label12.Text = Label12.Text & " [rc=" & returnCode & "] [st=" & status & "]"
+                Return False
+            End If
             Dim rc5000 As SCAPI.Recive5000 = New SCAPI.Recive5000(resp_data)
             pData008 = rc5000.DataJSON
 
@@ -822,6 +875,11 @@ Public Class MOJAMI
 
             Dim resp_data(rcvd_len) As Byte
             Marshal.Copy(rcvd_data, resp_data, 0, rcvd_len)
+            Marshal.FreeHGlobal(rcvd_data)
+            If returnCode <> 0 Then
+                Label12.Text = Label12.Text & " [rc=" & returnCode & "] [st=" & status & "]"
+                Return False
+            End If
             Dim rc5000 As SCAPI.Recive5000 = New SCAPI.Recive5000(resp_data)
             pData009 = rc5000.DataJSON
 
@@ -892,6 +950,11 @@ Public Class MOJAMI
 
             Dim resp_data(rcvd_len) As Byte
             Marshal.Copy(rcvd_data, resp_data, 0, rcvd_len)
+            Marshal.FreeHGlobal(rcvd_data)
+            If returnCode <> 0 Then
+                Label12.Text = Label12.Text & " [rc=" & returnCode & "] [st=" & status & "]"
+                Return False
+            End If
             Dim rc5000 As SCAPI.Recive5000 = New SCAPI.Recive5000(resp_data)
             pData013 = rc5000.DataJSON
 
@@ -962,6 +1025,11 @@ Public Class MOJAMI
 
             Dim resp_data(rcvd_len) As Byte
             Marshal.Copy(rcvd_data, resp_data, 0, rcvd_len)
+            Marshal.FreeHGlobal(rcvd_data)
+            If returnCode <> 0 Then
+                Label12.Text = Label12.Text & " [rc=" & returnCode & "] [st=" & status & "]"
+                Return False
+            End If
             Dim rc5000 As SCAPI.Recive5000 = New SCAPI.Recive5000(resp_data)
             pData017 = rc5000.DataJSON
 

@@ -88,7 +88,7 @@ Module SCAPI_UTILS
             'Calcul de la val decimale resultante
             DecResult = (Dec1 * 16) + Dec2
             'Concatenation
-            BinOut = CByte(DecResult)
+            BinOut = BinOut & Chr(DecResult)
 
         Next
 
@@ -153,15 +153,14 @@ Module SCAPI_UTILS
 
     End Sub
     ''' <summary>
-    ''' The loop also adds 1 to i, so only characters 1, 3, 5... are read. Assigning pin0 / 10 to a
-    ''' Short rounds half to even, e.g. "7" (code 55) gives 6 and 5, appending "6050"; pin2_len
-    ''' grows by 2 per character read.
+    ''' The loop also adds 1 to i, so only characters 1, 3, 5... are read. "7" (code 55) gives 5
+    ''' and 5, appending "5050"; pin2_len grows by 2 per character read.
     ''' </summary>
     Public Sub pinx(ByVal pin As String, ByVal pin_len As Integer, ByRef pin2 As String, ByRef pin2_len As Integer)
         Dim i, pin1, pin0 As Short
         For i = 1 To pin_len Step 1
             pin0 = Asc(Mid(pin, i, 1))
-            pin1 = pin0 / 10
+            pin1 = pin0 \ 10
             pin0 = pin0 Mod 10
             pin2 = pin2 & (pin1 * 10) & (pin0 * 10)
             pin2_len = pin2_len + 2
@@ -181,7 +180,7 @@ Module SCAPI_UTILS
             ASCValue = Asc(Mid(StrIn, Indice, 1))
 
             'Conversion en hexa de la nouvelle val decimale
-            HexOut = HexOut & Hex(ASCValue)
+            HexOut = HexOut & Right$("0" & Hex(ASCValue), 2)
 
         Next
 

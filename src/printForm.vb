@@ -76,4 +76,10 @@ Public Class printForm
     Private Sub printForm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
     End Sub
+
+    Private Sub printForm_FormClosed(sender As Object, e As FormClosedEventArgs) Handles MyBase.FormClosed
+        Dim crptDoc As ReportDocument = Me.CrystalReportViewer1.ReportSource
+        crptDoc.Close()
+        crptDoc.Dispose()
+    End Sub
 End Class

@@ -22,11 +22,14 @@ Public Class HexConversionTests
         SCAPI_UTILS.BinToStr("AB", outText, 2)
         Assert.Equal("4142", outText)
         Dim hexOut As String = ""
-        SCAPI_UTILS.StrToHexStr("AB", hexOut)
-        Assert.Equal("4142", hexOut)
+        SCAPI_UTILS.StrToHexStr("A" & vbTab, hexOut)
+        Assert.Equal("4109", hexOut)
         Dim chars As String = ""
         SCAPI_UTILS.StrHexToCharCode("4142", chars)
         Assert.Equal("AB", chars)
+        Dim binText As String = ""
+        SCAPI_UTILS.StrToBin2("4142", binText)
+        Assert.Equal("AB", binText)
     End Sub
 
     <Fact>
@@ -40,9 +43,6 @@ Public Class HexConversionTests
         Dim n As Integer
         Call New Utilities().Str2Bin("ABCDE", bytes, n)
         Assert.Equal(2, n)
-        Dim last As String = ""
-        SCAPI_UTILS.StrToBin2("4142", last)
-        Assert.Equal("66", last)
     End Sub
 
     <Fact>
@@ -50,7 +50,7 @@ Public Class HexConversionTests
         Dim pin2 As String = ""
         Dim pin2Len As Integer = 0
         SCAPI_UTILS.pinx("7x7", 3, pin2, pin2Len)
-        Assert.Equal("60506050", pin2)
+        Assert.Equal("50505050", pin2)
         Assert.Equal(4, pin2Len)
     End Sub
 

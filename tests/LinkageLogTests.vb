@@ -72,12 +72,19 @@ Public Class LinkageLogTests
     End Sub
 
     <Fact>
-    Public Sub UnsupportedServiceIsShownAndNotAnswered()
+    Public Sub UnsupportedServiceOrFailedRequestIsShownAndNotAnswered()
         Using f = LoggedInMojami()
             WebLookup(Officer, "005")
             Tick(f)
             Assert.Equal("Connected (Service Not Support)", f.Label12.Text)
             Assert.Equal("search", NewestRow(Officer)("action"))
+
+            WebLookup(Officer, "002")
+            WithSetting("AMI_REGISTRY", IO.Path.Combine(IO.Path.GetTempPath(), "renroza-no-registry"), Sub() Tick(f))
+            Assert.Equal("Connected (Service ID: 002) [rc=-1] [st=" & AMI_STATUS.CANT_CONNECT & "]", f.Label12.Text)
+            Assert.Equal("search", NewestRow(Officer)("action"))
+            Tick(f)
+            Assert.Equal("search_ok", NewestRow(Officer)("action"))
         End Using
     End Sub
 

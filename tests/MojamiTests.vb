@@ -24,6 +24,20 @@ Public Class MojamiTests
     End Sub
 
     <Fact>
+    Public Sub ReaderWithoutACardIsReportedAndNoXKeyAsked()
+        WithSetting("SCAPI_READERS", ReadersFolder("Reader 1", ""),
+            Sub()
+                Using f As New MOJAMI()
+                    f.Show()
+                    Pump(Function() f.msgBox.Text.Length > 0)
+                    Assert.EndsWith("] " & SCAPI_STATUS1.SCAPI_STATUS_NO_CARD_PRESENT, f.msgBox.Text)
+                    Assert.DoesNotContain("Read Card Successed", f.msgBox.Text)
+                    Assert.False(f.Button3.Enabled)
+                End Using
+            End Sub)
+    End Sub
+
+    <Fact>
     Public Sub LoginGetsATKeyAndConnects()
         Using f = LoggedInMojami()
             Assert.Contains("Authorize LOGIN Success", f.msgBox.Text)
@@ -40,7 +54,7 @@ Public Class MojamiTests
         WithSetting("SCAPI_READERS", ReadersFolder("Reader 9", card),
             Sub()
                 Using f = StartMojami()
-                    WithDialogs(AddressOf f.Button3.PerformClick)
+                    Assert.Empty(WithDialogs(AddressOf f.Button3.PerformClick))
                     Assert.Contains("PIN Incorrect try = 2", f.msgBox.Text)
                     Assert.DoesNotContain("Authorize LOGIN Success", f.msgBox.Text)
                 End Using
@@ -86,6 +100,21 @@ Public Class MojamiTests
             Assert.Contains("houseID: 1001-000000-1", report)
             Assert.Contains("getByOfficer: นายสมหมาย รักงาน", report)
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub CommasColonsAndNullDatesStayInTheirFields()
+        Dim registry = RegistryWith("027/1100000000001.json", "ถนนพหลโยธิน", "ถนนพหลโยธิน, กม. 5: ขาเข้า",
+                                    "001/1100000000001.json", """dateOfMoveIn"":25600116", """dateOfMoveIn"":null")
+        WithSetting("AMI_REGISTRY", registry,
+            Sub()
+                Using f = LoggedInMojami()
+                    f.txtSearchPID.Text = "1100000000001"
+                    Assert.Empty(WithDialogs(Sub() CallHandler(f, "Button2_Click", f.Button2, EventArgs.Empty)))
+                    Assert.Equal("52 ปี", f.lbAge.Text)
+                    Assert.Equal("99/1 ซอยสุขใจ ถนนพหลโยธิน, กม. 5: ขาเข้า ตำบลบางเขน อำเภอเมือง จังหวัดนนทบุรี ", f.lbAddress.Text)
+                End Using
+            End Sub)
     End Sub
 
 End Class

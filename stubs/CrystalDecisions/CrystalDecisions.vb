@@ -1,13 +1,20 @@
 ' Stand-in for the Crystal Reports runtime, a renderer that is not rebuilt here: a report keeps
-' the parameter values it is given (the report file it loads is not read), and the viewer's
-' Refresh shows each parameter with its value as text.
+' the parameter values it is given until it is closed (the report file it loads is not read), and
+' the viewer's Refresh shows each parameter with its value as text.
 
 Namespace CrystalDecisions.CrystalReports.Engine
 
     Public Class ReportDocument
+        Inherits ComponentModel.Component
+
         Friend ReadOnly ParameterValues As New Dictionary(Of String, Object)
 
         Public Sub Load(filename As String)
+        End Sub
+
+        ''' <summary>Closes the loaded report: its parameter values are gone.</summary>
+        Public Sub Close()
+            ParameterValues.Clear()
         End Sub
 
         Public Sub SetParameterValue(name As String, value As Object)
