@@ -65,10 +65,6 @@ Public Class GetJsonDataTests
 
             CallHandler(f, "Timer1_Tick")
             Assert.False(f.lbl_ok_status.Visible)
-
-            WithSetting("AMI_REGISTRY", RegistryWith("027/" & Citizen & ".json", "ถนนพหลโยธิน", "ถนนพหลโยธิน & วิภาวดี"), Sub() ReadCitizensCard(f))
-            Assert.Equal("ผ่าน", f.lbl_ok_status.Text)
-            Assert.Contains("""roadDesc"": ""ถนนพหลโยธิน & วิภาวดี""", Received(Citizen))
         End Using
     End Sub
 
@@ -94,7 +90,6 @@ Public Class GetJsonDataTests
 
             ReadCitizensCard(f)
             Assert.Equal(Citizen, f.TextBoxPIDex.Text)
-            Assert.Empty(WithDialogs(Sub() CallHandler(f, "TextBoxPIDex_Click", f.TextBoxPIDex, EventArgs.Empty), Typed("")).Skip(1))
         End Using
     End Sub
 

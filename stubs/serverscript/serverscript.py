@@ -13,7 +13,7 @@ import os
 import re
 import sys
 from http.server import BaseHTTPRequestHandler, ThreadingHTTPServer
-from urllib.parse import unquote_plus
+from urllib.parse import unquote
 
 RECORD_FIELDS = ["persinfo", "marrinfo", "wifeinfo", "addrinfo", "fatherinfo", "fathermarrinfo",
                  "motherinfo", "divorceinfo"]
@@ -57,7 +57,7 @@ def form_fields(text):
     fields = {}
     for pair in text.split("&"):
         name, _, value = pair.partition("=")
-        fields[unquote_plus(name)] = unquote_plus(value)
+        fields[unquote(name)] = unquote(value)
     return fields
 
 
