@@ -20,12 +20,12 @@ Public Class JsonPost
             Dim dataToPost As Byte() = Encoding.UTF8.GetBytes(JsonConvert.SerializeObject(dictData, Formatting.Indented))
             byRequest = webClient.UploadData(urlToPost, "post", dataToPost)
             System.Console.WriteLine(Encoding.Default.GetString(byRequest))
-            webClient.Dispose()
             Return True
         Catch ex As Exception
             System.Console.WriteLine(ex.Message)
-            webClient.Dispose()
             Return False
+        Finally
+            webClient.Dispose()
         End Try
     End Function
 
