@@ -1,4 +1,4 @@
-' L1: the SCAPI_COM and SCAPI_OPE wrappers against the card-reader stand-in.
+' The SCAPI_COM and SCAPI_OPE wrappers against the card-reader stand-in.
 Public Class CardReaderTests
 
     <Fact>

@@ -1,7 +1,7 @@
 Imports System.IO
 
-' GetJsonData's jobs (G1-G10), created from code as nothing in the program opens it, and
-' JsonPost (L4), against the card-reader, Linkage Center and server-script stand-ins.
+' GetJsonData's jobs, created from code as nothing in the program opens it, and
+' JsonPost, against the card-reader, Linkage Center and server-script stand-ins.
 Public Class GetJsonDataTests
 
     Private Const Citizen As String = "1100000000001"

@@ -1,4 +1,4 @@
-' L3: the hex and text conversions that build applet IDs and X-key input.
+' The hex and text conversions that build applet IDs and X-key input.
 Public Class HexConversionTests
 
     <Fact>

@@ -1,7 +1,7 @@
 Imports System.Data
 Imports MySql.Data.MySqlClient
 
-' M2's ConnectDB, M4's answers to web lookups and M6's exit, against the MariaDB that .ci/run
+' MOJAMI's ConnectDB, its answers to web lookups and its exit, against the MariaDB that .ci/run
 ' starts (Database/mariadb.sh).
 Public Class LinkageLogTests
 

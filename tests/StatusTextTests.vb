@@ -1,4 +1,4 @@
-' L2: the status texts the forms show for SCAPI and Linkage Center codes.
+' The status texts the forms show for SCAPI and Linkage Center codes.
 Public Class StatusTextTests
 
     <Fact>
