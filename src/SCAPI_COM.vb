@@ -192,10 +192,10 @@ Module SCAPI_OPE
     ''' </summary>
     Declare Function GetInfoADM Lib "scapi_ope.dll" _
         (ByVal version As String, _
-         ByRef status As Integer, _
+         ByRef state As Integer, _
          ByRef authorize As Integer, _
          ByVal laser_number As String, _
-         ByRef p4 As Integer) As Short
+         ByRef status As Integer) As Short
 
     Declare Function GetInfoACM Lib "scapi_ope.dll" _
          (ByVal version As String, _
@@ -204,9 +204,9 @@ Module SCAPI_OPE
 
     Declare Function GetInfoTemplate Lib "scapi_ope.dll" _
          (ByVal version As String, _
-          ByRef status As Integer, _
+          ByRef state As Integer, _
           ByVal share_data As String, _
-          ByRef p3 As Integer) As Short
+          ByRef status As Integer) As Short
 
     Declare Function VerifyPIN Lib "scapi_ope.dll" _
          (ByVal pin_id As Integer, _
@@ -245,8 +245,6 @@ Module SCAPI_OPE
                                 ByRef authorize As Integer, ByRef laser_number As String,
                                 ByRef err_code As Integer) As Short
         Dim status As Integer = 0
-        ' Arguments bind by position. state goes to the declared "status" parameter, and the error
-        ' status comes back through the one named p4.
         GetInfo_ADM = GetInfoADM(version, state, authorize, laser_number, status)
         err_code = status
     End Function
@@ -262,8 +260,6 @@ Module SCAPI_OPE
     Public Function GetInfo_Template(ByVal card_type As Integer, ByRef version As String, ByRef state As Integer,
                                      ByRef share_data As String, ByRef err_code As Integer) As Short
         Dim status As Integer = 0
-        ' By position, state fills the declared "status" parameter and the error status comes back
-        ' through p3.
         GetInfo_Template = GetInfoTemplate(version, state, share_data, status)
         err_code = status
     End Function
