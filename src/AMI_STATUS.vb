@@ -20,10 +20,10 @@ Public Class AMI_STATUS
     ''' Maps a status code to display text. Any code without a case below, including zero, gets the
     ''' Case Else text, so the result is never empty.
     ''' </summary>
-    Public Function GetStatus(ByVal status3 As Long) As String
+    Public Function GetStatus(ByVal status As Long) As String
         GetStatus = ""
         ' Convert status code to string and return
-        Select Case (status3)
+        Select Case (status)
             Case AMI_STATUS.REQUEST_TIMEOUT
                 GetStatus = "REQUEST TIMEOUT"
             Case AMI_STATUS.CONNECT_LOST

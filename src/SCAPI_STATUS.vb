@@ -4,8 +4,8 @@
 ''' </summary>
 Public Class SCAPI_STATUS
 
-    Public Function GetStatus(ByVal status3 As Long) As String
-        GetStatus = GetSCAPIErrText(status3)
+    Public Function GetStatus(ByVal status As Long) As String
+        GetStatus = GetSCAPIErrText(status)
         If GetStatus = "UNKNOWN ERROR" Then GetStatus = "Unknow Status"
     End Function
 
