@@ -75,7 +75,7 @@ Public Class GetJsonData
                 Dim aid As Byte() = New Byte(64) {}
                 Dim aidLen As Integer
                 Dim u As Utilities = New Utilities
-                u.Str2Bin("A000000054480001", aid, aidLen)
+                u.Str2Bin(MOI_AID, aid, aidLen)
                 returnCode = SCAPI_COM.SelectApplet(aid(0), aidLen, status)
                 TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "********** Button1_Click-4. SCAPI.electApplet **********"
                 If returnCode = 0 Then
@@ -91,7 +91,7 @@ Public Class GetJsonData
                     TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "********** Button1_Click-5. ReadData **********"
                     TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "ReadData returnCode=[" & returnCode.ToString & "] "
                     TextBoxPID.Text = pData
-                    u.Str2Bin("A000000084060002", aid, aidLen)
+                    u.Str2Bin(ADM_AID, aid, aidLen)
                     returnCode = SCAPI_COM.SelectApplet(aid(0), aidLen, status)
                     TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "********** Button1_Click-6. SelectApplet **********"
                     TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "SelectApplet.. returnCode=[" & returnCode.ToString & "] "
@@ -183,7 +183,7 @@ Public Class GetJsonData
         TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "********** Button5Click-1. Try **********"
         Try
             TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "Try Pass.."
-            u.Str2Bin("A000000084060002", aid, aidLen)
+            u.Str2Bin(ADM_AID, aid, aidLen)
             returnCode = SCAPI_COM.SelectApplet(aid(0), aidLen, status)
             TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "********** Button5Click-2. SCAPI.SelectApplet **********"
             TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "SCAPI.SelectApplet [returnCode=" & returnCode.ToString & "]"
@@ -209,7 +209,7 @@ Public Class GetJsonData
                 returnCode = SCAPI_OPE.VerifyPIN(1, 0, ptry_remain, status)
                 TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "********** Button5Click-4. VerifyPIN **********"
                 If returnCode <> 0 Then
-                    If status = 1001 Then
+                    If status = SCAPI_STATUS_INCORRECT_PIN Then
                         TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "VerifyPIN [returnCode=" & returnCode.ToString & "] PIN Incorrect [try_remain=" & ptry_remain.ToString & "]"
                         MessageBox.Show("PIN Incorrect Try = " & ptry_remain.ToString, "Button5Click")
                     Else
@@ -238,7 +238,7 @@ Public Class GetJsonData
                             TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "Get Match Status Error [returnCode=" & returnCode.ToString & "] [Status=" & status.ToString & "]"
                             MessageBox.Show("Get Match Status Error " & status.ToString, "Button5Click")
                         Else
-                            If matchStatus <> 1 Then
+                            If matchStatus <> MATCH_STATUS_MATCH Then
                                 TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "Match Status Not match " & matchStatus.ToString
                                 MessageBox.Show("Match Status Not match " & matchStatus.ToString, "Button5Click")
                             Else
@@ -518,7 +518,7 @@ Public Class GetJsonData
                 Dim aid As Byte() = New Byte(64) {}
                 Dim aidLen As Integer
                 Dim u As Utilities = New Utilities
-                u.Str2Bin("A000000054480001", aid, aidLen)
+                u.Str2Bin(MOI_AID, aid, aidLen)
                 returnCode = 99
                 status = -99
                 returnCode = SCAPI_COM.SelectApplet(aid(0), aidLen, status)
@@ -552,7 +552,7 @@ Public Class GetJsonData
                     pPreperso = Space(20)
                     TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "********** Button6_Click-grantAccessLKbyCARD-6. SCAPI.GetCardInfo **********"
                     TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "SCAPI.GetCardInfo [returnCode=" & returnCode.ToString & "] [pCID=" & pCid & "] [pre_perso=" & pPreperso & "] [perso=" & pPerso & "]"
-                    u.Str2Bin("A000000084060002", aid, aidLen)
+                    u.Str2Bin(ADM_AID, aid, aidLen)
                     returnCode = 99
                     status = -99
                     returnCode = SCAPI_COM.SelectApplet(aid(0), aidLen, status)
@@ -665,7 +665,7 @@ Public Class GetJsonData
                 returnCode = SCAPI_COM.GetCardStatus(art, offset, buffer_size, pLen, status) 'Get ART of the card form the last Answer To Reset
                 returnCode = 0
                 status = 0
-                u.Str2Bin("A000000054480001", aid, aidLen)
+                u.Str2Bin(MOI_AID, aid, aidLen)
                 returnCode = SCAPI_COM.SelectApplet(aid(0), aidLen, status)
                 If returnCode = 0 Then
                     returnCode = 0
@@ -687,7 +687,7 @@ Public Class GetJsonData
                     status = 0
                     returnCode = SCAPI_COM.GetCardInfo(pCid, pLoffice, pHn, pPreperso, pPerso, status)
                     TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "pCID=" & pCid & ", pre_perso=" & pPreperso & ", perso=" & pPerso
-                    u.Str2Bin("A000000084060002", aid, aidLen)
+                    u.Str2Bin(ADM_AID, aid, aidLen)
                     returnCode = SCAPI_COM.SelectApplet(aid(0), aidLen, status)
                     Dim mode As String
                     Dim info As String
@@ -703,7 +703,7 @@ Public Class GetJsonData
                         Dim ptry_remain As Integer
                         returnCode = SCAPI_OPE.VerifyPIN(1, 0, ptry_remain, status)
                         If returnCode <> 0 Then
-                            If status = 1001 Then
+                            If status = SCAPI_STATUS_INCORRECT_PIN Then
                                 TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "5090 PIN Incorrect try = " & ptry_remain.ToString
                             End If
                         Else
@@ -718,7 +718,7 @@ Public Class GetJsonData
                             If returnCode <> 0 Then
                                 TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "5090 Get Match Status Error " & status.ToString
                             Else
-                                If matchStatus <> 1 Then
+                                If matchStatus <> MATCH_STATUS_MATCH Then
                                     TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "5090 Match Status not match " & matchStatus.ToString
                                 Else
                                     TextBox4.Text = cryptoSubject

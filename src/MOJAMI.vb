@@ -88,7 +88,7 @@ Public Class MOJAMI
                 Dim bytAID() As Byte = New Byte(64) {}
                 Dim nAID As Integer
                 Dim util As Utilities = New Utilities()
-                util.Str2Bin("A000000054480001", bytAID, nAID)
+                util.Str2Bin(MOI_AID, bytAID, nAID)
                 returnCode = SCAPI_COM.SelectApplet(bytAID(0), nAID, status)
                 If returnCode = 0 Then
                     returnCode = 99
@@ -112,7 +112,7 @@ Public Class MOJAMI
                     lbOfficerName.Text = officerName.Replace("##", " ").Replace("#", "")
 
                     '********READ CID
-                    util.Str2Bin("A000000084060002", bytAID, nAID)
+                    util.Str2Bin(ADM_AID, bytAID, nAID)
                     returnCode = SCAPI_COM.SelectApplet(bytAID(0), nAID, status)
                     Dim i_app_label As String = Space(16)
                     Dim i_person_id As String = Space(20)
@@ -190,7 +190,7 @@ Public Class MOJAMI
         Dim bytAID() As Byte = New Byte(64) {}
         Dim nAID As Integer
         Try
-            util.Str2Bin("A000000084060002", bytAID, nAID)
+            util.Str2Bin(ADM_AID, bytAID, nAID)
             returnCode = SCAPI_COM.SelectApplet(bytAID(0), nAID, status)
 
             Dim info As String = Space(5)
@@ -211,7 +211,7 @@ Public Class MOJAMI
             Dim pin_left As Integer
             returnCode = SCAPI_OPE.VerifyPIN(rand_num, verify_pin, pin_left, status)
             If returnCode <> 0 Then
-                If status = 1001 Then
+                If status = SCAPI_STATUS_INCORRECT_PIN Then
                     msgBox.Text = msgBox.Text + Environment.NewLine + "PIN Incorrect try = " & pin_left.ToString
                 End If
                 Exit Sub
@@ -234,8 +234,7 @@ Public Class MOJAMI
                 msgBox.Text = msgBox.Text + Environment.NewLine + "Get Match Status Error " + status.ToString
                 Exit Sub
             End If
-            Dim matchStatus As Integer = 1
-            If Gm_size <> matchStatus Then
+            If Gm_size <> MATCH_STATUS_MATCH Then
                 msgBox.Text = msgBox.Text + Environment.NewLine + "Match Status not match " + Gm_size.ToString
                 Exit Sub
             End If
