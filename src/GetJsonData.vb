@@ -373,7 +373,6 @@ Public Class GetJsonData
             Dim byteData As String = $"{"5000"}{TextBoxTKey.Text.Trim}{OfficeCode}{VersionCode}{ServiceCode}{PID}"
             Dim timeout As Integer = 30
             returnCode = SCAPI.AMI_REQUEST("", byteData, byteData.Length, reply5000, reply_alloc_size, recv, timeout, status)
-            Dim a As String = TextBoxOutput.Text
             TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & Environment.NewLine
             Dim output(recv) As Byte
             Marshal.Copy(reply5000, output, 0, recv)
@@ -439,7 +438,6 @@ Public Class GetJsonData
             Dim byteData As String = $"{"5000"}{TextBoxTKey.Text.Trim}{OfficeCode}{VersionCode}{ServiceCode}{PID}"
             Dim timeout As Integer = 30
             returnCode = SCAPI.AMI_REQUEST("", byteData, byteData.Length, reply5000, reply_alloc_size, recv, timeout, status)
-            Dim a As String = TextBoxOutput.Text
             TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine
             Dim output(recv) As Byte
             Marshal.Copy(reply5000, output, 0, recv)
@@ -548,7 +546,6 @@ Public Class GetJsonData
                     returnCode = 99
                     status = -99
                     returnCode = SCAPI_COM.GetCardInfo(pCid, pLoffice, pHn, pPreperso, pPerso, status)
-                    pPreperso = Space(20)
                     pPreperso = Space(20)
                     TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "********** Button6_Click-grantAccessLKbyCARD-6. SCAPI.GetCardInfo **********"
                     TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "SCAPI.GetCardInfo [returnCode=" & returnCode.ToString & "] [pCID=" & pCid & "] [pre_perso=" & pPreperso & "] [perso=" & pPerso & "]"
@@ -790,7 +787,6 @@ Public Class GetJsonData
             reqdata1_size = System.Runtime.InteropServices.Marshal.SizeOf(reqdata1)
             timeout = 30
             ret = SCAPI.AMI_REQUEST("", reqdata1, reqdata1_size, reply1, reply_alloc_size, reply_size, timeout, reason_code)
-            Dim a As String = TextBoxOutput.Text
             TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & Environment.NewLine
             TextBoxOutput.Text = "Code " & System.Text.Encoding.Default.GetString(reply1.Reqno).Trim
             TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine

@@ -324,7 +324,6 @@ Public Class MOJAMI
             timeout = 30
             Dim rcvd_data As IntPtr = Marshal.AllocHGlobal(rcvd_bfsize)
             returnCode = SCAPI.AMI_REQUEST("", data5000, data5000.Length, rcvd_data, rcvd_bfsize, rcvd_len, timeout, status)
-            Dim msgText As String = msgBox.Text
             msgBox.Text = msgBox.Text + Environment.NewLine + Environment.NewLine
 
             Dim resp_data(rcvd_len) As Byte
@@ -345,7 +344,6 @@ Public Class MOJAMI
             timeout = 30
             Dim rcvd_data_027 As IntPtr = Marshal.AllocHGlobal(rcvd_bfsize)
             returnCode = SCAPI.AMI_REQUEST("", data5000_027, data5000_027.Length, rcvd_data_027, rcvd_bfsize, rcvd_len, timeout, status)
-            Dim msgText_027 As String = msgBox.Text
             msgBox.Text = msgBox.Text + Environment.NewLine + Environment.NewLine
 
             Dim resp_data_027(rcvd_len) As Byte
@@ -546,7 +544,6 @@ Public Class MOJAMI
             timeout = 30
             Dim rcvd_data As IntPtr = Marshal.AllocHGlobal(rcvd_bfsize)
             returnCode = SCAPI.AMI_REQUEST("", data5000, data5000.Length, rcvd_data, rcvd_bfsize, rcvd_len, timeout, status)
-            Dim msgText As String = msgBox.Text
             msgBox.Text = msgBox.Text + Environment.NewLine + Environment.NewLine
 
             Dim resp_data(rcvd_len) As Byte
@@ -567,7 +564,6 @@ Public Class MOJAMI
             timeout = 30
             Dim rcvd_data_027 As IntPtr = Marshal.AllocHGlobal(rcvd_bfsize)
             returnCode = SCAPI.AMI_REQUEST("", data5000_027, data5000_027.Length, rcvd_data_027, rcvd_bfsize, rcvd_len, timeout, status)
-            Dim msgText_027 As String = msgBox.Text
             msgBox.Text = msgBox.Text + Environment.NewLine + Environment.NewLine
 
             Dim resp_data_027(rcvd_len) As Byte
@@ -616,7 +612,6 @@ Public Class MOJAMI
     End Function
 
     Private Function GetData001_01(pData001 As String, pData027 As String) As String
-        Dim p As myPeople = New myPeople
         pData001 = pData001.Replace("{", "").Replace("}", "")
         pData027 = pData027.Replace("{", "").Replace("}", "")
 
@@ -638,13 +633,11 @@ Public Class MOJAMI
             status = -99
             rcvd_len = 0
             rcvd_bfsize = (64 * 1024)
-            timeout = 30
             ' ***Begining : how to argument
             Dim data5000 As String = String.Format("{0}{1}{2}{3}{4}{5}", "5000", TKEY.Text.Trim, service_code0, version_code, service_code, txtSearchPID.Text.Trim())
             timeout = 30
             Dim rcvd_data As IntPtr = Marshal.AllocHGlobal(rcvd_bfsize)
             returnCode = SCAPI.AMI_REQUEST("", data5000, data5000.Length, rcvd_data, rcvd_bfsize, rcvd_len, timeout, status)
-            Dim msgText As String = msgBox.Text
             msgBox.Text = msgBox.Text + Environment.NewLine + Environment.NewLine
 
             Dim resp_data(rcvd_len) As Byte
@@ -692,7 +685,6 @@ Public Class MOJAMI
     End Function
 
     Private Function GetData002_01(pData002 As String) As String
-        Dim p As myPeople = New myPeople
         pData002 = pData002.Replace("{", "").Replace("}", "")
 
         Return "{" & pData002.Substring(0, Len(pData002) - 1) & "}"
@@ -713,13 +705,11 @@ Public Class MOJAMI
             status = -99
             rcvd_len = 0
             rcvd_bfsize = (64 * 1024)
-            timeout = 30
             ' ***Begining : how to argument
             Dim data5000 As String = String.Format("{0}{1}{2}{3}{4}{5}", "5000", TKEY.Text.Trim, service_code0, version_code, service_code, txtSearchPID.Text.Trim())
             timeout = 30
             Dim rcvd_data As IntPtr = Marshal.AllocHGlobal(rcvd_bfsize)
             returnCode = SCAPI.AMI_REQUEST("", data5000, data5000.Length, rcvd_data, rcvd_bfsize, rcvd_len, timeout, status)
-            Dim msgText As String = msgBox.Text
             msgBox.Text = msgBox.Text + Environment.NewLine + Environment.NewLine
 
             Dim resp_data(rcvd_len) As Byte
@@ -767,7 +757,6 @@ Public Class MOJAMI
     End Function
 
     Private Function GetData007_01(pData As String) As String
-        Dim p As myPeople = New myPeople
         pData = pData.Replace("{", "").Replace("}", "").Replace(".", "")
 
         Return "{" & pData.Substring(0, Len(pData) - 1) & "}"
@@ -788,13 +777,11 @@ Public Class MOJAMI
             status = -99
             rcvd_len = 0
             rcvd_bfsize = (64 * 1024)
-            timeout = 30
             ' ***Begining : how to argument
             Dim data5000 As String = String.Format("{0}{1}{2}{3}{4}{5}", "5000", TKEY.Text.Trim, service_code0, version_code, service_code, txtSearchPID.Text.Trim())
             timeout = 30
             Dim rcvd_data As IntPtr = Marshal.AllocHGlobal(rcvd_bfsize)
             returnCode = SCAPI.AMI_REQUEST("", data5000, data5000.Length, rcvd_data, rcvd_bfsize, rcvd_len, timeout, status)
-            Dim msgText As String = msgBox.Text
             msgBox.Text = msgBox.Text + Environment.NewLine + Environment.NewLine
 
             Dim resp_data(rcvd_len) As Byte
@@ -842,7 +829,6 @@ Public Class MOJAMI
     End Function
 
     Private Function GetData008_01(pData As String) As String
-        Dim p As myPeople = New myPeople
         pData = pData.Replace("{", "").Replace("}", "")
 
         Return "{" & pData.Substring(0, Len(pData) - 1) & "}"
@@ -863,13 +849,11 @@ Public Class MOJAMI
             status = -99
             rcvd_len = 0
             rcvd_bfsize = (64 * 1024)
-            timeout = 30
             ' ***Begining : how to argument
             Dim data5000 As String = String.Format("{0}{1}{2}{3}{4}{5}", "5000", TKEY.Text.Trim, service_code0, version_code, service_code, txtSearchPID.Text.Trim())
             timeout = 30
             Dim rcvd_data As IntPtr = Marshal.AllocHGlobal(rcvd_bfsize)
             returnCode = SCAPI.AMI_REQUEST("", data5000, data5000.Length, rcvd_data, rcvd_bfsize, rcvd_len, timeout, status)
-            Dim msgText As String = msgBox.Text
             msgBox.Text = msgBox.Text + Environment.NewLine + Environment.NewLine
 
             Dim resp_data(rcvd_len) As Byte
@@ -917,7 +901,6 @@ Public Class MOJAMI
     End Function
 
     Private Function GetData009_01(pData As String) As String
-        Dim p As myPeople = New myPeople
         pData = pData.Replace("{", "").Replace("}", "").Replace(".", "")
 
         Return "{" & pData.Substring(0, Len(pData) - 1) & "}"
@@ -938,13 +921,11 @@ Public Class MOJAMI
             status = -99
             rcvd_len = 0
             rcvd_bfsize = (64 * 1024)
-            timeout = 30
             ' ***Begining : how to argument
             Dim data5000 As String = String.Format("{0}{1}{2}{3}{4}{5}", "5000", TKEY.Text.Trim, service_code0, version_code, service_code, txtSearchPID.Text.Trim())
             timeout = 30
             Dim rcvd_data As IntPtr = Marshal.AllocHGlobal(rcvd_bfsize)
             returnCode = SCAPI.AMI_REQUEST("", data5000, data5000.Length, rcvd_data, rcvd_bfsize, rcvd_len, timeout, status)
-            Dim msgText As String = msgBox.Text
             msgBox.Text = msgBox.Text + Environment.NewLine + Environment.NewLine
 
             Dim resp_data(rcvd_len) As Byte
@@ -992,7 +973,6 @@ Public Class MOJAMI
     End Function
 
     Private Function GetData013_01(pData As String) As String
-        Dim p As myPeople = New myPeople
         pData = pData.Replace("{", "").Replace("}", "").Replace(".", "")
 
         Return "{" & pData.Substring(0, Len(pData) - 1) & "}"
@@ -1013,13 +993,11 @@ Public Class MOJAMI
             status = -99
             rcvd_len = 0
             rcvd_bfsize = (64 * 1024)
-            timeout = 30
             ' ***Begining : how to argument
             Dim data5000 As String = String.Format("{0}{1}{2}{3}{4}{5}", "5000", TKEY.Text.Trim, service_code0, version_code, service_code, txtSearchPID.Text.Trim())
             timeout = 30
             Dim rcvd_data As IntPtr = Marshal.AllocHGlobal(rcvd_bfsize)
             returnCode = SCAPI.AMI_REQUEST("", data5000, data5000.Length, rcvd_data, rcvd_bfsize, rcvd_len, timeout, status)
-            Dim msgText As String = msgBox.Text
             msgBox.Text = msgBox.Text + Environment.NewLine + Environment.NewLine
 
             Dim resp_data(rcvd_len) As Byte
@@ -1067,7 +1045,6 @@ Public Class MOJAMI
     End Function
 
     Private Function GetData017_01(pData As String) As String
-        Dim p As myPeople = New myPeople
         pData = pData.Replace("{", "").Replace("}", "")
 
         Return "{" & pData.Substring(0, Len(pData) - 1) & "}"

@@ -7,7 +7,7 @@ Module SCAPI_UTILS
 
     Public Sub BinToStr(ByRef BinIn As String, ByRef StrOut As String, ByVal size As Short)
 
-        Dim c, Indice As Short
+        Dim Indice As Short
         Dim HexChar As String
 
         ' size must not exceed Len(BinIn), since Asc("") raises an error. The output is appended
@@ -99,13 +99,11 @@ Module SCAPI_UTILS
         Dim c As Short
         Dim Indice As Short
         Dim Dec1, Dec2, DecResult As Short
-        Dim ByteOut() As Object
         Dim HexChar As String
 
         d = Len(StrIn)
         c = 1
         Dim LenFina As Short = d / 2
-        ReDim ByteOut(LenFina)
 
 
         For Indice = 0 To LenFina - 1
