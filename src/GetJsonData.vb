@@ -569,7 +569,7 @@ Public Class GetJsonData
                     TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "SCAPI.GetInfoADM [returnCode=" & returnCode.ToString & "] [authorize=" & authorize.ToString & "]"
                     authorize = 1
                     If authorize <> 0 Then ' Got Code & ID
-                        Dim strData As String = System.BitConverter.ToString(Encoding.Default.GetBytes(rc9080.XKey32)).ToString.Replace("-", "")
+                        Dim strData As String = System.BitConverter.ToString(Encoding.Default.GetBytes(rc9080.XKey32)).Replace("-", "")
                         Dim strDataLen As Integer = strData.Length
                         Dim rmacBk = Space(5000)
                         Dim rmacBkLen As Integer = rmacBk.Length
@@ -618,10 +618,10 @@ Public Class GetJsonData
                                 Dim rc5090 = New SCAPI.Recive5090(output)
                                 TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "********** Button6_Click-grantAccessLKbyCARD-12. Recive5090 **********"
                                 If rc5090.ReturnStatus5 <> 0 Then
-                                    TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "Recive5090 [rc5090.ReturnStatus5=" & rc5090.ReturnStatus5.ToString & "]"
-                                    MessageBox.Show("คำขอ รหัส5090 ผิดพลาด รหัส=" & rc5090.ReturnStatus5.ToString, "grantAccessLKbyCARD")
+                                    TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "Recive5090 [rc5090.ReturnStatus5=" & rc5090.ReturnStatus5 & "]"
+                                    MessageBox.Show("คำขอ รหัส5090 ผิดพลาด รหัส=" & rc5090.ReturnStatus5, "grantAccessLKbyCARD")
                                 Else
-                                    TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "Recive5090 **** Authorize Success By People CARD (" & rc5090.ReturnStatus5.ToString & ")"
+                                    TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "Recive5090 **** Authorize Success By People CARD (" & rc5090.ReturnStatus5 & ")"
                                     Button8Click()
                                 End If
                             End If
@@ -1052,7 +1052,7 @@ Public Class GetJsonData
         Dim arr = Split(parseStr, ",")
         For x = 0 To arr.length - 1
             Dim keyvalue = Split(arr(x), ":")
-            dict.Add(keyvalue(0).Trim, keyvalue(1).ToString)
+            dict.Add(keyvalue(0).Trim, keyvalue(1))
             If keyvalue(0) = "femalePID" Then
                 MsgBox("femalePID=" & dict(keyvalue(0)))
             End If

@@ -46,7 +46,7 @@ Public Class MOJAMI
         returnCode = SCAPI_COM.ListReader(list_Reader, status)
         If returnCode = 0 Then
             list_Reader = list_Reader.Trim
-            Dim n As Integer = Convert.ToInt32(list_Reader.ToString.Substring(0, 2))
+            Dim n As Integer = Convert.ToInt32(list_Reader.Substring(0, 2))
             ComboBox1.Items.Add(list_Reader.Substring(2, n))
             ComboBox1.SelectedIndex = 0
             list_Reader = list_Reader.Substring(n + 2)
@@ -147,9 +147,9 @@ Public Class MOJAMI
         Try
             Dim data9080 As String
             If OrgCode.Trim().Length() = 5 Then
-                data9080 = String.Format("{0}{1}{2}{3}", "9080", U_PID.ToString.Trim, U_CID.ToString.Trim, OrgCode.ToString().Trim)
+                data9080 = String.Format("{0}{1}{2}{3}", "9080", U_PID.Trim, U_CID.Trim, OrgCode.Trim)
             Else
-                data9080 = String.Format("{0}{1}{2}{3}", "9080", U_PID.ToString.Trim, U_CID.ToString, "     ")
+                data9080 = String.Format("{0}{1}{2}{3}", "9080", U_PID.Trim, U_CID, "     ")
             End If
             msgBox.Text = msgBox.Text + Environment.NewLine + Environment.NewLine + data9080
 
