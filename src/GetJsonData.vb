@@ -63,13 +63,13 @@ Public Class GetJsonData
                 TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "SCAPI.OpenReader returnCode=[" & returnCode.ToString & "] [status=" & status.ToString & "]"
                 returnCode = 99
                 status = -99
-                Dim art As String = Space(100)
-                Dim offset As Integer = 0
-                Dim buffer_size As Integer = 100
-                Dim pLen As Integer = -999
-                returnCode = SCAPI_COM.GetCardStatus(art, offset, buffer_size, pLen, status) 'Get ART of the card form the last Answer To Reset
+                Dim atr As String = Space(100)
+                Dim atr_size As Integer = 0
+                Dim time_out As Integer = 100
+                Dim card_type As Integer = -999
+                returnCode = SCAPI_COM.GetCardStatus(atr, atr_size, time_out, card_type, status) 'Get ATR of the card from the last Answer To Reset
                 TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "********** Button1_Click-3. SCAPI.GetCardStatus **********"
-                TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "Get Card Status returnCode=[" & returnCode.ToString & "] [status=" & status.ToString & "] [ART=" & art.Trim & "]"
+                TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "Get Card Status returnCode=[" & returnCode.ToString & "] [status=" & status.ToString & "] [ART=" & atr.Trim & "]"
                 returnCode = 99
                 status = -99
                 Dim aid As Byte() = New Byte(64) {}
@@ -504,15 +504,15 @@ Public Class GetJsonData
             TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "********** Button6_Click-grantAccessLKbyCARD-2. SCAPI.OpenReader **********"
             If returnCode = 0 Then ' successful case
                 TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "SCAPI.OpenReader pass"
-                Dim art As String = Space(100)
-                Dim offset As Integer = 0
-                Dim buffer_size As Integer = 100
-                Dim pLen As Integer = -999
+                Dim atr As String = Space(100)
+                Dim atr_size As Integer = 0
+                Dim time_out As Integer = 100
+                Dim card_type As Integer = -999
                 returnCode = 99
                 status = -99
-                returnCode = SCAPI_COM.GetCardStatus(art, offset, buffer_size, pLen, status) 'Get ART of the card form the last Answer To Reset
+                returnCode = SCAPI_COM.GetCardStatus(atr, atr_size, time_out, card_type, status) 'Get ATR of the card from the last Answer To Reset
                 TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "********** Button6_Click-grantAccessLKbyCARD-3. SCAPI.GetCardStatus **********"
-                TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "SCAPI.GetCardStatus 5090 [returnCode=" & returnCode.ToString & "] [status" & status.ToString & "] [ART=" & art.Trim & "]"
+                TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "SCAPI.GetCardStatus 5090 [returnCode=" & returnCode.ToString & "] [status" & status.ToString & "] [ART=" & atr.Trim & "]"
                 Dim aid As Byte() = New Byte(64) {}
                 Dim aidLen As Integer
                 Dim u As Utilities = New Utilities
@@ -655,11 +655,11 @@ Public Class GetJsonData
             If returnCode = 0 Then ' successful case
                 returnCode = 0
                 status = 0
-                Dim art As String = Space(100)
+                Dim atr As String = Space(100)
                 Dim offset As Integer = 0
-                Dim buffer_size As Integer = 100
-                Dim pLen As Integer = -999
-                returnCode = SCAPI_COM.GetCardStatus(art, offset, buffer_size, pLen, status) 'Get ART of the card form the last Answer To Reset
+                Dim time_out As Integer = 100
+                Dim card_type As Integer = -999
+                returnCode = SCAPI_COM.GetCardStatus(atr, offset, time_out, card_type, status) 'Get ATR of the card from the last Answer To Reset
                 returnCode = 0
                 status = 0
                 u.Str2Bin(MOI_AID, aid, aidLen)

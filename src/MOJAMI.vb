@@ -77,11 +77,11 @@ Public Class MOJAMI
             If returnCode = 0 Then
                 returnCode = 99
                 status = -99
-                Dim state As String = Space(100)
-                Dim state_size As Integer = 0
-                Dim state_bfsize As Integer = 100
-                Dim state_onl As Integer = -999
-                returnCode = SCAPI_COM.GetCardStatus(state, state_size, state_bfsize, state_onl, status)
+                Dim atr As String = Space(100)
+                Dim atr_size As Integer = 0
+                Dim time_out As Integer = 100
+                Dim card_type As Integer = -999
+                returnCode = SCAPI_COM.GetCardStatus(atr, atr_size, time_out, card_type, status)
 
                 returnCode = 99
                 status = -99
@@ -114,13 +114,13 @@ Public Class MOJAMI
                     '********READ CID
                     util.Str2Bin(ADM_AID, bytAID, nAID)
                     returnCode = SCAPI_COM.SelectApplet(bytAID(0), nAID, status)
-                    Dim i_app_label As String = Space(16)
-                    Dim i_person_id As String = Space(20)
-                    Dim i_expire_date As String = Space(20)
-                    Dim i_start_date As String = Space(20)
-                    Dim i_card_id As String = Space(20)
-                    returnCode = SCAPI_COM.GetCardInfo(i_app_label, i_start_date, i_card_id, i_person_id, i_expire_date, status)
-                    U_CID = i_app_label
+                    Dim i_card_sn As String = Space(16)
+                    Dim i_pre_perso As String = Space(20)
+                    Dim i_perso As String = Space(20)
+                    Dim i_chip As String = Space(20)
+                    Dim i_os As String = Space(20)
+                    returnCode = SCAPI_COM.GetCardInfo(i_card_sn, i_chip, i_os, i_pre_perso, i_perso, status)
+                    U_CID = i_card_sn
                 End If
 
             Else
