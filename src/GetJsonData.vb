@@ -1078,36 +1078,36 @@ Public Class GetJsonData
     Public Function jsonfillparent(parent, persinfo) As String
         Dim parseStr = Split(persinfo.substring(1, persinfo.length - 2).Replace("""", "").trim, ",")
         Dim x = 0
-        Dim fatherName = ""
-        Dim fatherNationalityCode As String = ""
-        Dim fatherNationalityDesc As String = ""
+        Dim parentName = ""
+        Dim parentNationalityCode As String = ""
+        Dim parentNationalityDesc As String = ""
         For x = 0 To parseStr.length - 1
             Dim keyvalue = Split(parseStr(x), ":")
             If parent = 1 Then
                 If keyvalue(0) = "fatherName" Then
-                    fatherName = keyvalue(1)
+                    parentName = keyvalue(1)
                 ElseIf keyvalue(0) = "fatherNationalityCode" Then
-                    fatherNationalityCode = keyvalue(1)
+                    parentNationalityCode = keyvalue(1)
                 ElseIf keyvalue(0) = "fatherNationalityDesc" Then
-                    fatherNationalityDesc = keyvalue(1)
+                    parentNationalityDesc = keyvalue(1)
                 End If
             ElseIf keyvalue(0) = "motherName" Then
-                fatherName = keyvalue(1)
+                parentName = keyvalue(1)
             ElseIf keyvalue(0) = "motherNationalityCode" Then
-                fatherNationalityCode = keyvalue(1)
+                parentNationalityCode = keyvalue(1)
             ElseIf keyvalue(0) = "motherNationalityDesc" Then
-                fatherNationalityDesc = keyvalue(1)
+                parentNationalityDesc = keyvalue(1)
             End If
         Next
         Dim arrParent As String() = New String(parseStr.length() - 1) {}
         For x = 0 To parseStr.length - 1
             Dim keyvalue = Split(parseStr(x), ":")
             If keyvalue(0) = "firstName" Then
-                keyvalue(1) = fatherName
+                keyvalue(1) = parentName
             ElseIf keyvalue(0) = "nationalityCode" Then
-                keyvalue(1) = fatherNationalityCode
+                keyvalue(1) = parentNationalityCode
             ElseIf keyvalue(0) = "nationalityDesc" Then
-                keyvalue(1) = fatherNationalityDesc
+                keyvalue(1) = parentNationalityDesc
             ElseIf keyvalue(0) = "genderCode" Then
                 If parent = 1 Then
                     keyvalue(1) = 1
