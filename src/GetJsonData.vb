@@ -401,25 +401,9 @@ Public Class GetJsonData
             TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine
             TextBoxOutput.Text = TextBoxOutput.Text & "Data JSON: " & Environment.NewLine & rc5000.DataJSON & ">"
             TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & " "
-            Dim serverscript = txtServerScript.Text
             Dim postData As String = "PersonalID=" & TextBoxPIDex.Text.Trim & "&data=" & Uri.EscapeDataString(rc5000.DataJSON)
             MessageBox.Show("1..datajson=" & postData, "ButtonSend5000Click")
-            Dim request As System.Net.WebRequest
-            request = System.Net.WebRequest.Create(serverscript)
-            request.Method = "POST"
-            Dim byteArray As Byte() = Encoding.UTF8.GetBytes(postData)
-            request.ContentType = "application/x-www-form-urlencoded"
-            request.ContentLength = byteArray.Length
-            Dim dataStream As System.IO.Stream = request.GetRequestStream
-            dataStream.Write(byteArray, 0, byteArray.Length)
-            dataStream.Close()
-            Dim response As System.Net.WebResponse = request.GetResponse
-            dataStream = response.GetResponseStream
-            Dim reader As New System.IO.StreamReader(dataStream, System.Text.Encoding.GetEncoding(874))
-            Dim responseFromServer As String = reader.ReadToEnd()
-            reader.Close()
-            dataStream.Close()
-            response.Close()
+            Dim responseFromServer As String = PostToServerScript(postData)
             MessageBox.Show("2..datajson=" & responseFromServer, "ButtonSend5000Click")
         Catch ex As Exception
             MessageBox.Show(ex.Message, "ButtonSend5000Click")
@@ -926,24 +910,8 @@ Public Class GetJsonData
             Dim datastr_00023_01_027 As String
             datastr_00023_01_027 = Send5000AMI("00023", "01", "027", TextBoxPIDex.Text.Trim)
             TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & "-----code 00023-01-027 address INFO [" & datastr_00023_01_027 & "]"
-            Dim serverscript = txtServerScript.Text
             Dim postData As String = $"{"PersonalID="}{TextBoxPIDex.Text.Trim}{"&persinfo="}{Uri.EscapeDataString(datastr_00023_01_001)}{"&marrinfo="}{Uri.EscapeDataString(datastr_00023_01_005)}{"&wifeinfo="}{Uri.EscapeDataString(datastr_00023_01_01)}{"&addrinfo="}{Uri.EscapeDataString(datastr_00023_01_027)}{"&fatherinfo="}{Uri.EscapeDataString(datastr_00023_01_002)}{"&fathermarrinfo="}{Uri.EscapeDataString(datastr_00023_01_005_father)}{"&motherinfo="}{Uri.EscapeDataString(datastr_00023_01_003)}{"&divorceinfo="}{Uri.EscapeDataString(datastr_00023_01_006)}"
-            Dim request As System.Net.WebRequest
-            request = System.Net.WebRequest.Create(serverscript)
-            request.Method = "POST"
-            Dim byteArray As Byte() = Encoding.UTF8.GetBytes(postData)
-            request.ContentType = "application/x-www-form-urlencoded"
-            request.ContentLength = byteArray.Length
-            Dim dataStream As System.IO.Stream = request.GetRequestStream
-            dataStream.Write(byteArray, 0, byteArray.Length)
-            dataStream.Close()
-            Dim response As System.Net.WebResponse = request.GetResponse
-            dataStream = response.GetResponseStream
-            Dim reader As New System.IO.StreamReader(dataStream, System.Text.Encoding.GetEncoding(874))
-            Dim responseFromServer As String = reader.ReadToEnd()
-            reader.Close()
-            dataStream.Close()
-            response.Close()
+            Dim responseFromServer As String = PostToServerScript(postData)
             TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine
             TextBoxOutput.Text = TextBoxOutput.Text & "[responseFromServer=" & responseFromServer & "]"
             TextBoxOutput.Text = TextBoxOutput.Text & Environment.NewLine & " "
@@ -1011,31 +979,36 @@ Public Class GetJsonData
     End Sub
 
     Private Sub Button9_Click(sender As Object, e As EventArgs) Handles Button9.Click
-        Dim serverscript = txtServerScript.Text
         Dim postData As String = "PersonalID=1100000000001&data={""titleCode"" : 3,""titleDesc"":""นาย"",""titleName"":""นาย"",""titleSex"":1,""firstName"":""สมชาย"",""middleName"":"" "",""lastName"":""ใจดี"",""genderCode"":1,""genderDesc"":""ชาย"",""dateOfBirth"":25090407,""nationalityCode"":99,""nationalityDesc"":""ไทย"",""ownerStatusDesc"":""เจ้าบ้าน"",""statusOfPersonCode"":0,""statusOfPersonDesc"":""บุคคลนี้มีภูมิลำเนาอยู่ในบ้านนี้"",""dateOfMoveIn"":25600116,""age"":52,""fatherPersonalID"":1100000000002,""fatherName"":""สมศักดิ์"",""fatherNationalityCode"":99,""fatherNationalityDesc"":""ไทย"",""motherPersonalID"":1100000000003,""motherName"":""สมศรี"",""motherNationalityCode"":99,""motherNationalityDesc"":""ไทย"",""fullnameAndRank"":""นายสมชาย ใจดี""}"
         MessageBox.Show("1..datajson=" & postData, "Button9_Click")
         Try
-            Dim request As System.Net.WebRequest
-            request = System.Net.WebRequest.Create(serverscript)
-            request.Method = "POST"
-            Dim byteArray As Byte() = Encoding.UTF8.GetBytes(postData)
-            request.ContentType = "application/x-www-form-urlencoded"
-            request.ContentLength = byteArray.Length
-            Dim dataStream As System.IO.Stream = request.GetRequestStream
-            dataStream.Write(byteArray, 0, byteArray.Length)
-            dataStream.Close()
-            Dim response As System.Net.WebResponse = request.GetResponse
-            dataStream = response.GetResponseStream
-            Dim reader As New System.IO.StreamReader(dataStream, System.Text.Encoding.GetEncoding(874))
-            Dim responseFromServer As String = reader.ReadToEnd()
-            reader.Close()
-            dataStream.Close()
-            response.Close()
+            Dim responseFromServer As String = PostToServerScript(postData)
             MessageBox.Show("2..datajson=" & responseFromServer, "Button9_Click")
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Button9_Click")
         End Try
     End Sub
+
+    ''' <summary>Posts the form data to the server script in txtServerScript and returns its reply, read as TIS-620.</summary>
+    Private Function PostToServerScript(postData As String) As String
+        Dim request As System.Net.WebRequest
+        request = System.Net.WebRequest.Create(txtServerScript.Text)
+        request.Method = "POST"
+        Dim byteArray As Byte() = Encoding.UTF8.GetBytes(postData)
+        request.ContentType = "application/x-www-form-urlencoded"
+        request.ContentLength = byteArray.Length
+        Dim dataStream As System.IO.Stream = request.GetRequestStream
+        dataStream.Write(byteArray, 0, byteArray.Length)
+        dataStream.Close()
+        Dim response As System.Net.WebResponse = request.GetResponse
+        dataStream = response.GetResponseStream
+        Dim reader As New System.IO.StreamReader(dataStream, System.Text.Encoding.GetEncoding(874))
+        Dim responseFromServer As String = reader.ReadToEnd()
+        reader.Close()
+        dataStream.Close()
+        response.Close()
+        Return responseFromServer
+    End Function
 
     Private Sub Button11_Click(sender As Object, e As EventArgs) Handles Button11.Click
         Dim myInput = InputBox("Server script full path", "Change server script full path name", txtServerScript.Text)
